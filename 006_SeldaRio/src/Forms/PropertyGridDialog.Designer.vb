@@ -1,0 +1,47 @@
+Namespace Forms
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
+Partial Class PropertyGridDialog
+    Inherits System.Windows.Forms.Form
+
+    'Die Form überschreibt den Löschvorgang, um die Komponentenliste zu bereinigen.
+    <System.Diagnostics.DebuggerNonUserCode()> _
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        Try
+            If disposing AndAlso components IsNot Nothing Then
+                components.Dispose()
+            End If
+        Finally
+            MyBase.Dispose(disposing)
+        End Try
+    End Sub
+
+    'Wird vom Windows Form-Designer benötigt.
+    Private components As System.ComponentModel.IContainer
+
+    'Hinweis: Die folgende Prozedur ist für den Windows Form-Designer erforderlich.
+    'Das Bearbeiten ist mit dem Windows Form-Designer möglich.
+    'Das Bearbeiten mit dem Code-Editor ist nicht möglich.
+    <System.Diagnostics.DebuggerStepThrough()> _
+    Private Sub InitializeComponent()
+        Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(PropertyGridDialog))
+        Me.PropertyGrid = New System.Windows.Forms.PropertyGrid()
+        Me.SuspendLayout()
+        '
+        'PropertyGrid
+        '
+        resources.ApplyResources(Me.PropertyGrid, "PropertyGrid")
+        Me.PropertyGrid.Name = "PropertyGrid"
+        '
+        'PropertyGridDialog
+        '
+        resources.ApplyResources(Me, "$this")
+        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
+        Me.Controls.Add(Me.PropertyGrid)
+        Me.Name = "PropertyGridDialog"
+        Me.TopMost = True
+        Me.ResumeLayout(False)
+
+    End Sub
+    Friend WithEvents PropertyGrid As System.Windows.Forms.PropertyGrid
+End Class
+End Namespace

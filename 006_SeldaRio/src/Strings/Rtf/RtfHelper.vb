@@ -1,0 +1,57 @@
+Option Strict Off
+Option Explicit On
+
+Imports System.Text.RegularExpressions
+
+Namespace Strings.Rtf
+  Public Class RtfHelper
+
+    ' Static RegEx's
+    Private Shared RTFtoTextRegEx As New Regex("\{\*?\\[^{}]+}|[{}]|\\\n?[A-Za-z]+\n?(?:-?\d+)?[ ]?", RegexOptions.Compiled)
+
+    Private Shared FindRtfHexIdentifiersRegEx As New Regex("\\'[0-9a-fA-F][0-9a-fA-F]", RegexOptions.Compiled)
+
+    ''' <summary>
+    ''' Converts and RTF to string
+    ''' </summary>
+    ''' <param name="RTF"></param>
+    ''' <returns>String</returns>
+    ''' <remarks></remarks>
+    Public Shared Function RTFtoText(ByVal RTF As String) As String
+      Return RTFtoTextRegEx.Replace(UnescapeRTF(RTF), "")
+    End Function
+
+    ''' <summary>
+    ''' Replaces escaped characters with their literal characters
+    ''' </summary>
+    ''' <param name="RTF"></param>
+    ''' <returns>String</returns>
+    ''' <remarks></remarks>
+    Public Shared Function UnescapeRTF(ByVal RTF As String) As String
+      ' Each quote word includes its delimiting space, so "\lquote x" becomes "'x".
+      Return ReplaceHexIdentifiers(RTF.Replace("[space]", " ") _
+                                     .Replace("[tab]", vbTab) _
+                                     .Replace("\\", "\") _
+                                     .Replace("\{", "{") _
+                                     .Replace("\}", "}") _
+                                     .Replace("\~", "~") _
+                                     .Replace("\-", "-") _
+                                     .Replace("\_", "_") _
+                                     .Replace("\lquote ", "'") _
+                                     .Replace("\rquote ", "'") _
+                                     .Replace("\ldblquote ", """") _
+                                     .Replace("\rdblquote ", """"))
+    End Function
+
+    Public Shared Function ReplaceHexIdentifiers(ByVal rtf As String) As String
+      For Each m As Match In FindRtfHexIdentifiersRegEx.Matches(rtf)
+        ' Remove(0, 2) drops the \' prefix, leaving two hex digits from 00 to FF; \'41 becomes
+        ' Chr(65), "A". Chr maps 128 to 255 through the current ANSI code page. Replace swaps
+        ' every occurrence at once, so a repeated match finds nothing left to replace.
+        rtf = rtf.Replace(m.Value, Chr(Int32.Parse(m.Value.Remove(0, 2), Globalization.NumberStyles.HexNumber)))
+      Next
+      Return rtf
+    End Function
+
+  End Class
+End Namespace
