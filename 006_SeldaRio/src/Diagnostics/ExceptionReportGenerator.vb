@@ -44,7 +44,7 @@ Public Class ExceptionReportGenerator
 
     Public Function LoadFromDisk(ByVal FileName As String) As ExceptionReport
         Dim XMLSerializer As New XMLDocumentSerializer()
-        Dim doc As New Xml.XmlDocument()
+        Dim doc As New System.Xml.XmlDocument()
         doc.Load(FileName)
         ' The root name must match the one used when saving.
         Return XMLSerializer.Deserialize(doc, "Root")

@@ -69,7 +69,7 @@ Public Class FileNameSelectionTextBox
     ''' <remarks>The full file name or the full directory name is stored in this
     ''' Textbox.
     ''' </remarks>
-    <ComponentModel.DesignerSerializationVisibility(ComponentModel.DesignerSerializationVisibility.Hidden)>
+    <System.ComponentModel.DesignerSerializationVisibility(System.ComponentModel.DesignerSerializationVisibility.Hidden)>
     Public Property FileName As IO.FileInfo
         Get
             ' A new FileInfo is built on each read, and empty or illegal text makes it throw.
@@ -104,7 +104,7 @@ Public Class FileNameSelectionTextBox
     ''' <remarks> The full file name or the full directory name is stored in this
     ''' Textbox.
     ''' </remarks>
-    <ComponentModel.DesignerSerializationVisibility(ComponentModel.DesignerSerializationVisibility.Hidden)>
+    <System.ComponentModel.DesignerSerializationVisibility(System.ComponentModel.DesignerSerializationVisibility.Hidden)>
     Public Property DirectoryName As IO.DirectoryInfo
         Get
             ' Like FileName, this builds a new object on each read and throws for empty text.

@@ -9,8 +9,8 @@ Public Class SQLServerSelection
     Public Event PropertyChanged As System.ComponentModel.PropertyChangedEventHandler Implements System.ComponentModel.INotifyPropertyChanged.PropertyChanged
     Private _servers() As String
     Private _databases() As String
-    Private _serverEnumerationThread As Threading.Thread
-    Private _databaseEnumerationThread As Threading.Thread
+    Private _serverEnumerationThread As System.Threading.Thread
+    Private _databaseEnumerationThread As System.Threading.Thread
     Private _enableDatabaseSelection As Boolean = True
     Private _enableCredencialSelectoin As Boolean = True
     Private _enableServerSelection As Boolean = True
@@ -271,8 +271,8 @@ Public Class SQLServerSelection
 
             If Me.DesignMode Then Return
 
-            If Me._serverEnumerationThread Is Nothing OrElse Me._serverEnumerationThread.ThreadState = Threading.ThreadState.Stopped Then
-                Me._serverEnumerationThread = New Threading.Thread(AddressOf EnumerateServers)
+            If Me._serverEnumerationThread Is Nothing OrElse Me._serverEnumerationThread.ThreadState = System.Threading.ThreadState.Stopped Then
+                Me._serverEnumerationThread = New System.Threading.Thread(AddressOf EnumerateServers)
 
                 Me._serverEnumerationThread.Start()
 

@@ -23,7 +23,7 @@ Public Class TreeGridNodeCollection
 
 
 
-    Public Sub Add(ByVal item As TreeGridNode) Implements System.Collections.Generic.ICollection(Of TreeGridNode).Add
+    Public Overloads Sub Add(ByVal item As TreeGridNode) Implements System.Collections.Generic.ICollection(Of TreeGridNode).Add
         _TreeNodeCollection.Add(item)
         ' The grid view is attached only after the node is in the tree collection, so a failed Add
         ' leaves the node unattached.
@@ -98,7 +98,7 @@ Public Class TreeGridNodeCollection
         Return _TreeNodeCollection.IndexOf(item)
     End Function
 
-    Public Sub Insert(ByVal index As Integer, ByVal item As TreeGridNode) Implements System.Collections.Generic.IList(Of TreeGridNode).Insert
+    Public Overloads Sub Insert(ByVal index As Integer, ByVal item As TreeGridNode) Implements System.Collections.Generic.IList(Of TreeGridNode).Insert
         _TreeNodeCollection.Insert(index, item)
         item.TreeGridView = _TreeGridView
     End Sub
