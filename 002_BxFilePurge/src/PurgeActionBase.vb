@@ -31,5 +31,18 @@ Public MustInherit Class PurgeActionBase
 
     End Function
 
+    ''' <summary>
+    ''' The files of GetFiles, oldest first, by the earlier of their write and creation times.
+    ''' </summary>
+    Protected Function GetFilesOldestFirst() As List(Of FileInfo)
+        Return GetFiles().OrderBy(Function(f) If(f.LastWriteTime < f.CreationTime, f.LastWriteTime, f.CreationTime)).ToList()
+    End Function
+
+    Protected Sub DeleteFile(ByVal file As FileInfo, ByVal result As PurgeResult)
+        result.DeletedFiles += 1
+        result.DeletedBytes += file.Length
+        file.Delete()
+    End Sub
+
 
 End Class
