@@ -1,3 +1,6 @@
+' The windows under test share one display and message loop, so tests run one at a time.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 ''' <summary>
 ''' Runs the suite's programs as a user would: the built exe under Mono, with its arguments.
 ''' </summary>
@@ -47,5 +50,33 @@ Public Module Programs
             Return (p.ExitCode, output & errorText.Result)
         End Using
     End Function
+
+    ''' <summary>
+    ''' Lets the message loop run until done is true or the seconds have passed; returns done.
+    ''' </summary>
+    Public Function WaitFor(ByVal done As Func(Of Boolean), Optional ByVal seconds As Double = 5) As Boolean
+        Dim until As Date = Now.AddSeconds(seconds)
+        While Not done() AndAlso Now < until
+            Application.DoEvents()
+            Threading.Thread.Sleep(20)
+        End While
+        Return done()
+    End Function
+
+    ''' <summary>
+    ''' Closes the first open form of type T as soon as it shows, so a modal dialog that a button
+    ''' opens gives control back to the test; the form is handed to inspect before it closes.
+    ''' </summary>
+    Public Sub CloseWhenShown(Of T As Form)(Optional ByVal inspect As Action(Of T) = Nothing)
+        Dim timer As New Timer With {.Interval = 100}
+        AddHandler timer.Tick, Sub()
+                                   Dim dialog = Application.OpenForms.OfType(Of T)().FirstOrDefault()
+                                   If dialog Is Nothing OrElse Not dialog.Visible Then Exit Sub
+                                   timer.Stop()
+                                   inspect?.Invoke(dialog)
+                                   dialog.Close()
+                               End Sub
+        timer.Start()
+    End Sub
 
 End Module

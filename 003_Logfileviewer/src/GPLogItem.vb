@@ -11,7 +11,8 @@ Public Class GPLogItem
             ' Fixed columns: logger 21–41, level 43–44, function 46–76, message from 80 on.
             LoggerName = line.Substring(21, 21).Trim
             ' Each two-digit field is converted implicitly to Integer; a non-numeric field throws.
-            LogDate = New DateTime(line.Substring(0, 2).Trim, line.Substring(3, 2).Trim, line.Substring(6, 2).Trim, line.Substring(9, 2).Trim, line.Substring(12, 2).Trim, line.Substring(15, 2).Trim, line.Substring(18, 2).Trim, DateTimeKind.Local)
+            ' The two-digit year counts from 2000.
+            LogDate = New DateTime(2000 + CInt(line.Substring(0, 2).Trim), line.Substring(3, 2).Trim, line.Substring(6, 2).Trim, line.Substring(9, 2).Trim, line.Substring(12, 2).Trim, line.Substring(15, 2).Trim, line.Substring(18, 2).Trim, DateTimeKind.Local)
             LogLevel = ConvertLogLevel(line.Substring(43, 2))
 
             ProcessID = 0

@@ -124,7 +124,8 @@ Public Class LogFile
         End Using
 
         For Each CompleteLine As String In CompressRawLines(LogContent)
-            Dim l As New LogItem
+            Dim l As LogItem = New GPLogItem
+            If Not l.CanParse(CompleteLine) Then l = New LogItem
             l.Parse(CompleteLine)
             _LogItems.Add(l)
             LogTypeCount(l.LogLevel) += 1

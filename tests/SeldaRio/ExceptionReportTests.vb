@@ -1,6 +1,6 @@
 Imports SeldaRio.Diagnostics
 
-Namespace SeldaRio
+Namespace Library
     Public Class ExceptionReportTests
 
         <Fact>

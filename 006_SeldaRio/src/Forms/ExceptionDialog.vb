@@ -24,6 +24,14 @@ Public Class ExceptionDialog
         ' Fügen Sie Initialisierungen nach dem InitializeComponent()-Aufruf hinzu.
     End Sub
 
+    ''' <summary>
+    ''' A dialog already set up for ex, to be shown with the plain Show or ShowDialog.
+    ''' </summary>
+    Public Sub New(ByVal ex As System.Exception)
+        Me.New()
+        Init(ex, ex.Message)
+    End Sub
+
     Public Overloads Sub Show(ByVal ex As System.Exception, ByVal Message As String)
         Init(ex, Message)
         MyBase.Show()

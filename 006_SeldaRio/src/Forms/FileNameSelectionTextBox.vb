@@ -13,6 +13,14 @@ Public Class FileNameSelectionTextBox
         FolderSelection
         SaveFile
         OpenFile
+        DirectoryName = FolderSelection
+        Directory = FolderSelection
+        ExistingDirectory = FolderSelection
+        [Select] = FolderSelection
+        OpenFileDialog = OpenFile
+        ExistingFile = OpenFile
+        SelectOpenFile = OpenFile
+        SaveFileDialog = SaveFile
     End Enum
 
     Private _SelectionType As EnumSelectionType = EnumSelectionType.OpenFile
@@ -181,7 +189,7 @@ Public Class FileNameSelectionTextBox
                     End If
 
                 Case EnumSelectionType.FolderSelection
-                    If New FileInfo(TextBoxFileName.Text).Directory.Exists Then
+                    If New DirectoryInfo(TextBoxFileName.Text).Exists Then
                         TextBoxFileName.BackColor = _ValidFileNameColor
                     Else
                         TextBoxFileName.BackColor = _InvalidFileNameColor
