@@ -1,6 +1,6 @@
 ' Part of the SQL Server stand-in: runs T-SQL batches on SQLite. It rewrites only what SQLite
 ' lacks and the suite's SQL uses: dbo and three-part names (other databases are attached), TOP,
-' some T-SQL functions, IDENTITY, IF [NOT] EXISTS ... ELSE, BACKUP/RESTORE/CREATE/DROP DATABASE,
+' INSERT without INTO, 0x literals, some T-SQL functions, IDENTITY, IF [NOT] EXISTS ... ELSE, BACKUP/RESTORE/CREATE/DROP DATABASE,
 ' and the catalog views sys.databases / sysdatabases and INFORMATION_SCHEMA.
 Imports System.Text.RegularExpressions
 Imports Mono.Data.Sqlite
@@ -117,6 +117,7 @@ Public Class SqlEngine
         Run("CREATE TEMP VIEW information_schema_columns AS SELECT 'dbo' AS TABLE_SCHEMA, m.name AS TABLE_NAME, p.name AS COLUMN_NAME, p.cid + 1 AS ORDINAL_POSITION, p.dflt_value AS COLUMN_DEFAULT, " &
             "CASE WHEN p.""notnull"" OR p.pk THEN 'NO' ELSE 'YES' END AS IS_NULLABLE, lower(trim(CASE WHEN instr(p.type, '(') > 0 THEN substr(p.type, 1, instr(p.type, '(') - 1) ELSE p.type END)) AS DATA_TYPE, " &
             "CASE WHEN instr(p.type, '(') > 0 THEN CAST(substr(p.type, instr(p.type, '(') + 1) AS INTEGER) END AS CHARACTER_MAXIMUM_LENGTH FROM main.sqlite_master m JOIN pragma_table_info(m.name) p WHERE m.type = 'table' AND m.name NOT LIKE 'sqlite_%'")
+        Run("CREATE TEMP VIEW information_schema_routines AS SELECT NULL AS ROUTINE_NAME, NULL AS ROUTINE_TYPE, NULL AS ROUTINE_DEFINITION WHERE 0")
         Run("CREATE TEMP VIEW information_schema_key_column_usage AS SELECT 'PK_' || m.name AS CONSTRAINT_NAME, 'dbo' AS TABLE_SCHEMA, m.name AS TABLE_NAME, p.name AS COLUMN_NAME, p.pk AS ORDINAL_POSITION FROM main.sqlite_master m JOIN pragma_table_info(m.name) p WHERE m.type = 'table' AND p.pk > 0")
     End Sub
 
@@ -319,7 +320,7 @@ Public Class SqlEngine
         Dim sql As String = masked.ToString()
         ' Catalog views.
         sql = Regex.Replace(sql, "(\[?master\]?\.)?(\[?dbo\]?\.|\[?sys\]?\.)?\[?sysdatabases\]?|(\[?master\]?\.)?\[?sys\]?\.\[?databases\]?", "temp.sys_databases", Options)
-        sql = Regex.Replace(sql, "\[?INFORMATION_SCHEMA\]?\.\[?(TABLES|VIEWS|COLUMNS|KEY_COLUMN_USAGE)\]?", "temp.information_schema_$1", Options)
+        sql = Regex.Replace(sql, "\[?INFORMATION_SCHEMA\]?\.\[?(TABLES|VIEWS|COLUMNS|KEY_COLUMN_USAGE|ROUTINES)\]?", "temp.information_schema_$1", Options)
         ' Names: db.dbo.table and db..table, then dbo.table.
         sql = Regex.Replace(sql, "(?<![\w\]\.])\[?(\w+)\]?\.(?:\[?dbo\]?)?\.", Function(n) Attach(n.Groups(1).Value) & ".", Options)
         sql = Regex.Replace(sql, "(?<![\w\]\.])\[?dbo\]?\.", "", Options)
@@ -329,7 +330,9 @@ Public Class SqlEngine
             sql = top.Groups(1).Value & sql.Substring(top.Length)
             limit = top.Groups(2).Value
         End If
-        ' T-SQL functions and types.
+        ' T-SQL forms: INSERT without INTO, binary literals, functions and types.
+        sql = Regex.Replace(sql, "^(\s*INSERT)\s+(?!INTO\b)", "$1 INTO ", Options)
+        sql = Regex.Replace(sql, "\b0x([0-9A-F]*)\b", "X'$1'", Options)
         sql = Regex.Replace(sql, "\bGETDATE\s*\(\s*\)", "strftime('%Y-%m-%d %H:%M:%f', 'now', 'localtime')", Options)
         sql = Regex.Replace(sql, "\bGETUTCDATE\s*\(\s*\)", "strftime('%Y-%m-%d %H:%M:%f', 'now')", Options)
         sql = Regex.Replace(sql, "\bISNULL\s*\(", "IFNULL(", Options)
