@@ -160,18 +160,20 @@ Public Class ToolBase
             If _Running Then Exit Sub
             _Running = True
 
-            Threading.ThreadPool.QueueUserWorkItem(Sub() AsyncRunner())
+            System.Threading.ThreadPool.QueueUserWorkItem(Sub() AsyncRunner())
         Catch ex As Exception
             SetException(ex)
         End Try
     End Sub
 
     Private Sub Hold()
-        ' A check already in progress still finishes. _Holding stops the timer from being
-        ' restarted afterwards.
+        ' A check already in progress still finishes, and then clears _Running itself; _Holding
+        ' stops the timer from being restarted afterwards. Only a wait between checks ends here.
         _Holding = True
-        RepeatTimer.Stop()
-        _Running = False
+        If RepeatTimer.Enabled Then
+            RepeatTimer.Stop()
+            _Running = False
+        End If
     End Sub
 
     Private Sub AsyncRunner()
