@@ -9,19 +9,19 @@ Public Module Programs
     Public ReadOnly Root As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", ".."))
 
     ''' <summary>
-    ''' The output folder of a part's program, such as "002_BxFilePurge".
+    ''' The output folder of a project, given by its folder, such as "002_BxFilePurge/src".
     ''' </summary>
-    Public Function OutputFolder(ByVal part As String) As String
-        Return Path.Combine(Root, part, "src", "bin", "Debug", "net48")
+    Public Function OutputFolder(ByVal project As String) As String
+        Return Path.Combine(Root, project, "bin", "Debug", "net48")
     End Function
 
     ''' <summary>
     ''' Copies a program's output folder into a new temporary folder, so a test can give it its
     ''' own configuration file.
     ''' </summary>
-    Public Function CopyProgram(ByVal part As String) As String
+    Public Function CopyProgram(ByVal project As String) As String
         Dim target As String = NewTempFolder()
-        For Each file In Directory.GetFiles(OutputFolder(part))
+        For Each file In Directory.GetFiles(OutputFolder(project))
             IO.File.Copy(file, Path.Combine(target, Path.GetFileName(file)))
         Next
         Return target
@@ -65,7 +65,8 @@ Public Module Programs
 
     ''' <summary>
     ''' Closes the first open form of type T as soon as it shows, so a modal dialog that a button
-    ''' opens gives control back to the test; the form is handed to inspect before it closes.
+    ''' opens gives control back to the test; the form is handed to inspect first, which may also
+    ''' answer it.
     ''' </summary>
     Public Sub CloseWhenShown(Of T As Form)(Optional ByVal inspect As Action(Of T) = Nothing)
         Dim timer As New Timer With {.Interval = 100}
@@ -74,7 +75,8 @@ Public Module Programs
                                    If dialog Is Nothing OrElse Not dialog.Visible Then Exit Sub
                                    timer.Stop()
                                    inspect?.Invoke(dialog)
-                                   dialog.Close()
+                                   ' A dialog that inspect answered (OK, Cancel) closes by itself.
+                                   If dialog.DialogResult = DialogResult.None Then dialog.Close()
                                End Sub
         timer.Start()
     End Sub

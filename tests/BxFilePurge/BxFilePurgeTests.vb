@@ -1,7 +1,7 @@
 Namespace BxFilePurge
     Public Class BxFilePurgeTests
 
-        Private ReadOnly Exe As String = Path.Combine(Programs.OutputFolder("002_BxFilePurge"), "BxFilePurge.exe")
+        Private ReadOnly Exe As String = Path.Combine(Programs.OutputFolder("002_BxFilePurge/src"), "BxFilePurge.exe")
         Private ReadOnly Folder As String = Programs.NewTempFolder()
 
         ''' <summary>
@@ -82,7 +82,7 @@ Namespace BxFilePurge
 
         <Fact>
         Public Sub LogFileGoesToTheConfiguredFolder()
-            Dim program As String = Programs.CopyProgram("002_BxFilePurge")
+            Dim program As String = Programs.CopyProgram("002_BxFilePurge/src")
             Dim logs As String = Path.Combine(Folder, "logs")
             IO.File.WriteAllText(Path.Combine(program, "BxFilePurge.exe.config"),
                 "<configuration><appSettings><add key=""LogDirectory"" value=""" & logs & """/></appSettings></configuration>")

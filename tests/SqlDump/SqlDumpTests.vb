@@ -3,7 +3,7 @@ Namespace SqlDump
         Implements IDisposable
 
         Private ReadOnly Server As New SqlServerStandIn()
-        Private ReadOnly Exe As String = Path.Combine(Programs.OutputFolder("001_SqlDump"), "SqlDump.exe")
+        Private ReadOnly Exe As String = Path.Combine(Programs.OutputFolder("001_SqlDump/src"), "SqlDump.exe")
         Private ReadOnly Script As String = Path.Combine(Programs.NewTempFolder(), "dump.sql")
 
         Public Sub New()

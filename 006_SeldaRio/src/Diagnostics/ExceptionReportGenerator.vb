@@ -11,10 +11,10 @@ Public Class ExceptionReportGenerator
     Public ReadOnly Property DefaultExrepFileName() As String
         Get
             ' BaseDirectory ends with a separator, so the folder name can be appended directly.
-            ' Colons in the time are replaced because they are not allowed in Windows file names.
+            ' The time is written without separators that file names cannot hold.
             ' No extension is added. Reports made within the same second get the same name, so a
             ' later save overwrites an earlier one.
-            Return AppDomain.CurrentDomain.BaseDirectory & "ExceptionReports\" & IO.Path.GetFileNameWithoutExtension(My.Application.Info.AssemblyName) & "_" & Now.ToString().Replace(":", "_")
+            Return AppDomain.CurrentDomain.BaseDirectory & "ExceptionReports\" & IO.Path.GetFileNameWithoutExtension(My.Application.Info.AssemblyName) & "_" & Now.ToString("yyyy-MM-dd_HH-mm-ss")
         End Get
     End Property
 
@@ -72,11 +72,15 @@ Public Class ExceptionReportGenerator
         ' The file has to exist before the attachment is created, which is why it is saved first.
         Mes.Attachments.Add(New Attachment(ECRPath))
 
+        ' The system.net/mailSettings/smtp section of the program's configuration file, when it
+        ' names a host, sets the server instead.
         Dim Mail As New SmtpClient()
-        Mail.Host = "smtp.gmx.com"
-        Mail.Port = 25
-        Mail.EnableSsl = True
-        Mail.Credentials = New NetworkCredential("error.reports@vendor.example", "<SMTP_PASSWORD>")
+        If String.IsNullOrEmpty(Mail.Host) Then
+            Mail.Host = "smtp.gmx.com"
+            Mail.Port = 25
+            Mail.EnableSsl = True
+            Mail.Credentials = New NetworkCredential("error.reports@vendor.example", "<SMTP_PASSWORD>")
+        End If
 
         Mail.Send(Mes)
     End Sub

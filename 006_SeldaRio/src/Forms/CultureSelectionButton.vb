@@ -57,7 +57,7 @@ Public Class CultureSelectionButton
                 LanguageContextmenu.Show(Me, New Drawing.Point(Me.Width, 0), ToolStripDropDownDirection.AboveRight)
                 Exit Select
             Case ToolStripDropDownDirection.AboveLeft
-                LanguageContextmenu.Show(Me, New Drawing.Point(0, 0), ToolStripDropDownDirection.AboveRight)
+                LanguageContextmenu.Show(Me, New Drawing.Point(0, 0), ToolStripDropDownDirection.AboveLeft)
                 Exit Select
         End Select
     End Sub

@@ -69,7 +69,7 @@ Public Class ExceptionDialog
         End If
         ' Shrinks the form to the message and button panel plus 30 pixels, hiding Panel2 until the
         ' details are requested.
-        Me.Height = Me.SplitContainer1.Panel1.Height + 30
+        Me.Height = Me.SplitContainer1.SplitterDistance + 30
         Me.ButtonOK.Select()
 
         ' Without an exception there is nothing to detail, so the button is hidden and the caption

@@ -19,7 +19,7 @@ Public Class ExtendedExceptionDialog
             ' The file name fills the {0} placeholder of the localized saved message.
             MsgBox(ExceptionSavedMessage.ToString(FileName), , Nothing)
         Catch Exc As Exception
-            MsgBox(Exc, , Nothing)
+            MsgBox(Exc.Message, , Nothing)
         End Try
     End Sub
 

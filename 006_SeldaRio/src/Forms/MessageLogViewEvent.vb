@@ -113,6 +113,13 @@ Public Class MessageLogViewEvent
     End Sub
 
     ''' <summary>
+    ''' The line a log file gets for this entry, such as "Warning: disk low".
+    ''' </summary>
+    Public Overrides Function ToString() As String
+        Return String.Format("{0}: {1}", EventType, Message)
+    End Function
+
+    ''' <summary>
     ''' Overridable hook; the base entry has no action.
     ''' </summary>
     Protected Friend Overridable Function DoExecuteAction() As Boolean

@@ -3,13 +3,14 @@ Imports System.Data.SqlClient
 Namespace Forms
 ''' <summary>
 ''' Dialog around SQLDatabaseSelection that edits a connection. SQL holds the connection given to
-''' ShowDialog, or a new one with the edited connection string once OK is pressed.
+''' ShowDialog, or a new one with the edited connection string once OK is pressed and the
+''' connection opens; when it does not, the error shows and the dialog stays open.
 ''' </summary>
 Public Class SQLConnectionSettingDialog
     Inherits Form
 
-    Private ReadOnly Selection As New SQLDatabaseSelection
-    Private WithEvents ButtonOK As New Button
+    Friend ReadOnly Selection As New SQLDatabaseSelection
+    Friend WithEvents ButtonOK As New Button
     Private ReadOnly ButtonCancel As New Button
 
     Public Property SQL As SqlConnection
@@ -44,7 +45,16 @@ Public Class SQLConnectionSettingDialog
     End Function
 
     Private Sub ButtonOK_Click(ByVal sender As Object, ByVal e As EventArgs) Handles ButtonOK.Click
-        SQL = New SqlConnection(Selection.ConnectionString)
+        Dim connection As New SqlConnection(Selection.ConnectionString)
+        Try
+            connection.Open()
+            connection.Close()
+        Catch ex As SqlException
+            Dim dialog As New ExceptionDialog(ex)
+            dialog.ShowDialog()
+            Exit Sub
+        End Try
+        SQL = connection
         DialogResult = DialogResult.OK
     End Sub
 

@@ -87,7 +87,7 @@ Public Class UnhandledExceptionDialog
 
         ' Shrinks the form to the fixed top panel plus 30 pixels, so the details area starts
         ' collapsed until Details is clicked.
-        Me.Height = SplitContainer1.Panel1.Height + 30
+        Me.Height = SplitContainer1.SplitterDistance + 30
 
         ButtonOK.Select()
 

@@ -115,6 +115,7 @@ Public Class WebDownload
         If New FileInfo(_TempFileNAme).Exists Then FileSystem.DeleteFile(_TempFileNAme)
       Catch
       End Try
+      Me.SetState(EnumStatus.Failure)
       MsgBox(ex.Message)
     End Try
   End Sub
@@ -128,19 +129,12 @@ Public Class WebDownload
       Me._Timer.Stop()
       Me._StopWatch.Stop()
 
-      ' An error and a cancel both end in the Aborted state.
-      If Not e.Error Is Nothing Then
+      ' An error ends in the Failure state, a cancel in the Aborted state.
+      If Not e.Error Is Nothing AndAlso Not e.Cancelled Then
         Me.TextBoxError.Visible = True
         Me.TextBoxError.Text = e.Error.Message
-        Me._Aborted = True
-      End If
-
-      If e.Cancelled Then
-        Me._Aborted = True
-      End If
-
-
-      If Me._Aborted Then
+        Me.SetState(EnumStatus.Failure)
+      ElseIf e.Cancelled Or Me._Aborted Then
         Me.SetState(EnumStatus.Aborted)
       Else
 
@@ -177,7 +171,8 @@ Public Class WebDownload
     Dim bytesSec As Single = e.BytesReceived / Me._StopWatch.Elapsed.TotalSeconds / 1024
     ' Remaining kilobytes; 10,240 left at 512 per second gives a 20 second estimate.
     Dim bytesPerMilliSec As Integer = CInt((e.TotalBytesToReceive - e.BytesReceived) / 1024)
-    Dim timeLeft As New System.TimeSpan(0, 0, 0, bytesPerMilliSec / bytesSec)
+    ' Nothing received yet gives no speed and so no estimate.
+    Dim timeLeft As System.TimeSpan = If(bytesSec > 0, New System.TimeSpan(0, 0, 0, CInt(bytesPerMilliSec / bytesSec)), System.TimeSpan.Zero)
 
     Me.LabelBytes.Visible = True
     Me.LabelTime.Visible = True

@@ -9,6 +9,7 @@ Namespace Forms
         Inherits PropertyGrid
 
         Private _readOnly As Boolean = True
+        Private _refreshing As Boolean
         Public Property [ReadOnly] As Boolean
             Get
                 Return _readOnly
@@ -30,12 +31,17 @@ Namespace Forms
         End Sub
 
         Private Sub SetObjectAsReadOnly(ByVal targetObject As Object, ByVal isReadOnly As Boolean)
-            If (SelectedObject IsNot Nothing) Then
+            ' Refresh sets the selection again (under Mono), which comes back here; the flag ends
+            ' that round.
+            If (SelectedObject IsNot Nothing) AndAlso Not _refreshing Then
                 ' Attributes added later for the same object take precedence over earlier ones.
                 TypeDescriptor.AddAttributes(SelectedObject, New ReadOnlyAttribute(_readOnly))
-                Refresh()
-
-
+                _refreshing = True
+                Try
+                    Refresh()
+                Finally
+                    _refreshing = False
+                End Try
             End If
         End Sub
     End Class

@@ -52,8 +52,8 @@ Public Class CultureDetector
 
       Try
 
-        ' Keeps the folder name after the last backslash, such as "fr-FR".
-        Dim CultureStr As String = Directory.Remove(0, Directory.LastIndexOf("\") + 1)
+        ' Keeps the folder name, such as "fr-FR".
+        Dim CultureStr As String = Path.GetFileName(Directory)
         Dim Culture As CultureInfo = CultureInfo.GetCultureInfo(CultureStr)
 
         If Not Cultures.Contains(Culture) Then Cultures.Add(Culture)

@@ -60,7 +60,7 @@ Public Class UICultureChanger
         Try
             Form.SuspendLayout()
             Dim Resources As New InternalComponentResourceManager(Form.GetType)
-            Resources.ApplyResources(Form, Form.Name)
+            Resources.ApplyResources(Form, "$this")
             ' "$this.Text" is the designer's key for the form caption. A missing or empty value
             ' keeps the current caption.
             Dim FormText As String = Resources.GetString("$this.Text")
@@ -90,7 +90,7 @@ Public Class UICultureChanger
     Public Shared Sub ApplyCultureToControl(ByVal Control As Control)
         Dim Form As Form = Control.FindForm
         Dim Resources As New InternalComponentResourceManager(Form.GetType)
-        Resources.ApplyResources(Form, Form.Name)
+        Resources.ApplyResources(Form, "$this")
         ApplyCultureToControl(Control, Control.GetType, Resources)
     End Sub
 
@@ -246,7 +246,7 @@ Public Class UICultureChanger
         Dim Resources As New InternalComponentResourceManager(fndComponent.FieldInfo.DeclaringType)
         Resources.ApplyResources(fndComponent.Object, ObjectName)
 
-        For Each c In GetComponents(fndComponent, fndComponent.GetType)
+        For Each c In GetComponents(fndComponent.Object, fndComponent.Object.GetType)
             Try
                 ApplyCultureToComponent(c)
             Catch

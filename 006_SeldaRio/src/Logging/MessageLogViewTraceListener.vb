@@ -48,7 +48,7 @@ Public Class MessageLogViewTraceListener
             Select Case typeStr.ToLower
                 Case "debug"
                     type = MessageLogViewEvent.EnumEventType.Debug
-                Case "Info"
+                Case "info"
                     type = MessageLogViewEvent.EnumEventType.Info
                 Case "warning"
                     type = MessageLogViewEvent.EnumEventType.Warning
@@ -60,8 +60,8 @@ Public Class MessageLogViewTraceListener
                     type = MessageLogViewEvent.EnumEventType.Info
             End Select
 
-            evt = New MessageLogViewEvent(Source, type, DateTime)
-            evt.SubItems.Add(Text)
+            evt = New MessageLogViewEvent(Text, type, DateTime)
+            evt.SubItems.Add(Source)
         Catch ex As Exception
             evt = New MessageLogViewEvent(message, MessageLogViewEvent.EnumEventType.Info)
         End Try

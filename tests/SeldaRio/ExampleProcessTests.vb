@@ -1,0 +1,99 @@
+Imports SeldaRio.Diagnostics
+
+Namespace Library
+    ''' <summary>
+    ''' Jobs that need the example as its own program (an entry assembly for the exception report,
+    ''' a process that an unhandled error may end), driven with xdotool on the test display.
+    ''' </summary>
+    Public Class ExampleProcessTests
+        Implements IDisposable
+
+        Private ReadOnly Folder As String = Programs.CopyProgram("006_SeldaRio/example")
+        Private ReadOnly Example As Process
+
+        Public Sub New()
+            Dim info As New ProcessStartInfo("mono", """" & Path.Combine(Folder, "Example.exe") & """") With {.UseShellExecute = False, .WorkingDirectory = Folder}
+            info.EnvironmentVariables("MONO_IOMAP") = "all"
+            Example = Process.Start(info)
+            XDoTool("search --sync --name ""SeldaRio example"" windowfocus --sync")
+        End Sub
+
+        Private Shared Function XDoTool(ByVal arguments As String) As String
+            Dim info As New ProcessStartInfo("xdotool", arguments) With {.UseShellExecute = False, .RedirectStandardOutput = True}
+            Using tool = Process.Start(info)
+                Dim output = tool.StandardOutput.ReadToEndAsync()
+                If Not tool.WaitForExit(20000) Then tool.Kill()
+                Return output.Result
+            End Using
+        End Function
+
+        ''' <summary>
+        ''' Picks the item of the Dialogs menu (by its position) with the keyboard, again while the
+        ''' window it opens does not show up, and returns that window's id.
+        ''' </summary>
+        Private Shared Function OpenDialogsMenuItem(ByVal downs As Integer) As String
+            Dim window As String = ""
+            For attempt As Integer = 1 To 5
+                XDoTool("search --name ""SeldaRio example"" windowfocus --sync key alt+d" & String.Concat(Enumerable.Repeat(" Down", downs)) & " Return")
+                If Programs.WaitFor(Function()
+                                        window = XDoTool("search --name ""InvalidOperationException""").Trim()
+                                        Return window <> ""
+                                    End Function, 4) Then Exit For
+            Next
+            Return window.Split({vbLf}, StringSplitOptions.None)(0)
+        End Function
+
+        ''' <summary>
+        ''' Opens Dialogs > Extended exception dialog and clicks one of its two buttons, given by
+        ''' its centre in the designer's coordinates (the window is scaled to the display's font).
+        ''' </summary>
+        Private Sub ClickExtendedDialogButton(ByVal x As Integer, ByVal y As Integer)
+            Dim geometry = XDoTool("getwindowgeometry --shell " & OpenDialogsMenuItem(1)).Split({vbLf}, StringSplitOptions.RemoveEmptyEntries).
+                Select(Function(l) l.Split("="c)).Where(Function(p) p.Length = 2).ToDictionary(Function(p) p(0), Function(p) CInt(p(1)))
+            Dim scale As Double = geometry("WIDTH") / 377
+            XDoTool(String.Format("mousemove {0} {1} click 1", geometry("X") + CInt(x * scale), geometry("Y") + CInt(y * scale)))
+        End Sub
+
+        <Fact>
+        Public Sub ExtendedDialogSavesAReportThatLoadsBack()
+            ClickExtendedDialogButton(239, 85)
+            Dim reports As String = Path.Combine(Folder, "ExceptionReports")
+            Assert.True(Programs.WaitFor(Function() Directory.Exists(reports) AndAlso Directory.GetFiles(reports).Length = 1, 20))
+            Threading.Thread.Sleep(500)
+            Dim report As ExceptionReport = New ExceptionReportGenerator().LoadFromDisk(Directory.GetFiles(reports).Single())
+            Assert.Equal("The made-up agitator M-3 stopped.", report.Exception.Message)
+            Assert.Equal("Example", report.ApplicationInfo.Title)
+            Assert.NotNull(report.ScreenShot)
+        End Sub
+
+        <Fact>
+        Public Sub ExtendedDialogMailsTheReportToTheConfiguredServer()
+            Dim mailbox As String = Programs.NewTempFolder()
+            Dim smtp As New Process With {.StartInfo = New ProcessStartInfo("mono", String.Format("""{0}"" --port 2525 --folder ""{1}""", Path.Combine(Programs.Root, "stubs", "Smtp", "bin", "Debug", "net48", "Smtp.exe"), mailbox)) With {.UseShellExecute = False, .RedirectStandardOutput = True}}
+            smtp.Start()
+            Try
+                smtp.StandardOutput.ReadLine()
+                ClickExtendedDialogButton(206, 85)
+                Assert.True(Programs.WaitFor(Function() Directory.GetFiles(mailbox).Length = 1, 20))
+                Threading.Thread.Sleep(500)
+                Dim mail As String = IO.File.ReadAllText(Directory.GetFiles(mailbox).Single())
+                Assert.Contains("reports@mail.example", mail)
+                Assert.Contains("Example: InvalidOperationException", mail)
+            Finally
+                smtp.Kill()
+            End Try
+        End Sub
+
+        <Fact>
+        Public Sub UnhandledErrorShowsTheDialogAndEndsTheProgram()
+            XDoTool("windowfocus --sync " & OpenDialogsMenuItem(2) & " key Return")
+            Assert.True(Example.WaitForExit(20000))
+            Assert.Equal(255, Example.ExitCode)
+        End Sub
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+            If Not Example.HasExited Then Example.Kill()
+        End Sub
+
+    End Class
+End Namespace
