@@ -16,13 +16,16 @@ Public Module Programs
     End Function
 
     ''' <summary>
-    ''' Copies a program's output folder into a new temporary folder, so a test can give it its
+    ''' Copies a program's output folder, with its subfolders, into a new temporary folder, so a test can give it its
     ''' own configuration file.
     ''' </summary>
     Public Function CopyProgram(ByVal project As String) As String
         Dim target As String = NewTempFolder()
-        For Each file In Directory.GetFiles(OutputFolder(project))
-            IO.File.Copy(file, Path.Combine(target, Path.GetFileName(file)))
+        Dim source As String = OutputFolder(project)
+        For Each file In Directory.GetFiles(source, "*", SearchOption.AllDirectories)
+            Dim copy As String = Path.Combine(target, file.Substring(source.Length + 1))
+            Directory.CreateDirectory(Path.GetDirectoryName(copy))
+            IO.File.Copy(file, copy)
         Next
         Return target
     End Function

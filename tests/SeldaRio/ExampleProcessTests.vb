@@ -28,19 +28,24 @@ Namespace Library
         End Function
 
         ''' <summary>
-        ''' Picks the item of the Dialogs menu (by its position) with the keyboard, again while the
-        ''' window it opens does not show up, and returns that window's id.
+        ''' Sends the keys to the main window, again while the window they open does not show up, and
+        ''' returns that window's id.
         ''' </summary>
-        Private Shared Function OpenDialogsMenuItem(ByVal downs As Integer) As String
+        Private Shared Function OpenWindow(ByVal keys As String, ByVal title As String) As String
             Dim window As String = ""
             For attempt As Integer = 1 To 5
-                XDoTool("search --name ""SeldaRio example"" windowfocus --sync key alt+d" & String.Concat(Enumerable.Repeat(" Down", downs)) & " Return")
+                XDoTool("search --name ""SeldaRio example"" windowfocus --sync key " & keys)
                 If Programs.WaitFor(Function()
-                                        window = XDoTool("search --name ""InvalidOperationException""").Trim()
+                                        window = XDoTool("search --name """ & title & """").Trim()
                                         Return window <> ""
                                     End Function, 4) Then Exit For
             Next
             Return window.Split({vbLf}, StringSplitOptions.None)(0)
+        End Function
+
+        Private Shared Function Geometry(ByVal window As String) As Dictionary(Of String, Integer)
+            Return XDoTool("getwindowgeometry --shell " & window).Split({vbLf}, StringSplitOptions.RemoveEmptyEntries).
+                Select(Function(l) l.Split("="c)).Where(Function(p) p.Length = 2).ToDictionary(Function(p) p(0), Function(p) CInt(p(1)))
         End Function
 
         ''' <summary>
@@ -48,16 +53,16 @@ Namespace Library
         ''' its centre in the designer's coordinates (the window is scaled to the display's font).
         ''' </summary>
         Private Sub ClickExtendedDialogButton(ByVal x As Integer, ByVal y As Integer)
-            Dim geometry = XDoTool("getwindowgeometry --shell " & OpenDialogsMenuItem(1)).Split({vbLf}, StringSplitOptions.RemoveEmptyEntries).
-                Select(Function(l) l.Split("="c)).Where(Function(p) p.Length = 2).ToDictionary(Function(p) p(0), Function(p) CInt(p(1)))
+            Dim geometry = ExampleProcessTests.Geometry(OpenWindow("alt+d Down Return", "InvalidOperationException"))
             Dim scale As Double = geometry("WIDTH") / 377
             XDoTool(String.Format("mousemove {0} {1} click 1", geometry("X") + CInt(x * scale), geometry("Y") + CInt(y * scale)))
         End Sub
 
         <Fact>
         Public Sub ExtendedDialogSavesAReportThatLoadsBack()
-            ClickExtendedDialogButton(239, 85)
             Dim reports As String = Path.Combine(Folder, "ExceptionReports")
+            If Directory.Exists(reports) Then Directory.Delete(reports, True)
+            ClickExtendedDialogButton(239, 85)
             Assert.True(Programs.WaitFor(Function() Directory.Exists(reports) AndAlso Directory.GetFiles(reports).Length = 1, 20))
             Threading.Thread.Sleep(500)
             Dim report As ExceptionReport = New ExceptionReportGenerator().LoadFromDisk(Directory.GetFiles(reports).Single())
@@ -86,9 +91,27 @@ Namespace Library
 
         <Fact>
         Public Sub UnhandledErrorShowsTheDialogAndEndsTheProgram()
-            XDoTool("windowfocus --sync " & OpenDialogsMenuItem(2) & " key Return")
+            XDoTool("windowfocus --sync " & OpenWindow("alt+d Down Down Return", "InvalidOperationException") & " key Return")
             Assert.True(Example.WaitForExit(20000))
             Assert.Equal(255, Example.ExitCode)
+        End Sub
+
+        ''' <summary>
+        ''' Clicks into the culture list, picks its first (Home) or last (End) culture and presses the
+        ''' dialog's button below the list.
+        ''' </summary>
+        Private Shared Sub PickCulture(ByVal dialog As String, ByVal key As String)
+            Dim g = Geometry(dialog)
+            XDoTool(String.Format("mousemove {0} {1} click 1 key {2} mousemove {0} {3} click 1", g("X") + g("WIDTH") \ 2, g("Y") + g("HEIGHT") \ 2, key, g("Y") + g("HEIGHT") - 12))
+        End Sub
+
+        <Fact>
+        Public Sub SwitchingTheCultureReappliesTheWindowsResources()
+            Dim dialog As String = OpenWindow("alt+c Return", "Language")
+            PickCulture(dialog, "End")
+            Assert.True(Programs.WaitFor(Function() XDoTool("search --name ""SeldaRio-Beispiel""").Trim() <> "", 10))
+            PickCulture(dialog, "Home")
+            Assert.True(Programs.WaitFor(Function() XDoTool("search --name ""SeldaRio example""").Trim() <> "", 10))
         End Sub
 
         Public Sub Dispose() Implements IDisposable.Dispose

@@ -45,16 +45,17 @@ Public Class SQLConnectionSettingDialog
     End Function
 
     Private Sub ButtonOK_Click(ByVal sender As Object, ByVal e As EventArgs) Handles ButtonOK.Click
-        Dim connection As New SqlConnection(Selection.ConnectionString)
+        ' The connection is tried on a copy: once opened, a connection forgets its password.
         Try
-            connection.Open()
-            connection.Close()
+            Using trial As New SqlConnection(Selection.ConnectionString)
+                trial.Open()
+            End Using
         Catch ex As SqlException
             Dim dialog As New ExceptionDialog(ex)
             dialog.ShowDialog()
             Exit Sub
         End Try
-        SQL = connection
+        SQL = New SqlConnection(Selection.ConnectionString)
         DialogResult = DialogResult.OK
     End Sub
 
