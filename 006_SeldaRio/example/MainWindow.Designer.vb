@@ -40,6 +40,14 @@ Partial Class MainWindow
         Me.MenuConnectionDialog = New System.Windows.Forms.ToolStripMenuItem()
         Me.MenuConnectionEditor = New System.Windows.Forms.ToolStripMenuItem()
         Me.MenuCultureDialog = New System.Windows.Forms.ToolStripMenuItem()
+        Me.MenuControls = New System.Windows.Forms.ToolStripMenuItem()
+        Me.MenuTreeGrid = New System.Windows.Forms.ToolStripMenuItem()
+        Me.MenuAdvancedTree = New System.Windows.Forms.ToolStripMenuItem()
+        Me.MenuExpander = New System.Windows.Forms.ToolStripMenuItem()
+        Me.MenuBackgroundWork = New System.Windows.Forms.ToolStripMenuItem()
+        Me.MenuBackgroundFailure = New System.Windows.Forms.ToolStripMenuItem()
+        Me.MenuPrintPreview = New System.Windows.Forms.ToolStripMenuItem()
+        Me.MenuRtf = New System.Windows.Forms.ToolStripMenuItem()
         Me.PanelTop = New System.Windows.Forms.Panel()
         Me.CultureButton = New SeldaRio.Forms.CultureSelectionButton()
         Me.ElevationButton = New SeldaRio.Forms.PrivilegeElevationButton()
@@ -50,7 +58,7 @@ Partial Class MainWindow
         '
         'MenuStripMain
         '
-        Me.MenuStripMain.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.MenuLog, Me.MenuDialogs, Me.MenuSql, Me.MenuCulture})
+        Me.MenuStripMain.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.MenuLog, Me.MenuDialogs, Me.MenuSql, Me.MenuCulture, Me.MenuControls})
         Me.MenuStripMain.Name = "MenuStripMain"
         Me.MenuStripMain.Location = New System.Drawing.Point(0, 0)
         Me.MenuStripMain.Size = New System.Drawing.Size(800, 24)
@@ -169,6 +177,47 @@ Partial Class MainWindow
         Me.MenuCultureDialog.Name = "MenuCultureDialog"
         resources.ApplyResources(Me.MenuCultureDialog, "MenuCultureDialog")
         '
+        'MenuControls
+        '
+        Me.MenuControls.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.MenuTreeGrid, Me.MenuAdvancedTree, Me.MenuExpander, Me.MenuBackgroundWork, Me.MenuBackgroundFailure, Me.MenuPrintPreview, Me.MenuRtf})
+        Me.MenuControls.Name = "MenuControls"
+        resources.ApplyResources(Me.MenuControls, "MenuControls")
+        '
+        'MenuTreeGrid
+        '
+        Me.MenuTreeGrid.Name = "MenuTreeGrid"
+        resources.ApplyResources(Me.MenuTreeGrid, "MenuTreeGrid")
+        '
+        'MenuAdvancedTree
+        '
+        Me.MenuAdvancedTree.Name = "MenuAdvancedTree"
+        resources.ApplyResources(Me.MenuAdvancedTree, "MenuAdvancedTree")
+        '
+        'MenuExpander
+        '
+        Me.MenuExpander.Name = "MenuExpander"
+        resources.ApplyResources(Me.MenuExpander, "MenuExpander")
+        '
+        'MenuBackgroundWork
+        '
+        Me.MenuBackgroundWork.Name = "MenuBackgroundWork"
+        resources.ApplyResources(Me.MenuBackgroundWork, "MenuBackgroundWork")
+        '
+        'MenuBackgroundFailure
+        '
+        Me.MenuBackgroundFailure.Name = "MenuBackgroundFailure"
+        resources.ApplyResources(Me.MenuBackgroundFailure, "MenuBackgroundFailure")
+        '
+        'MenuPrintPreview
+        '
+        Me.MenuPrintPreview.Name = "MenuPrintPreview"
+        resources.ApplyResources(Me.MenuPrintPreview, "MenuPrintPreview")
+        '
+        'MenuRtf
+        '
+        Me.MenuRtf.Name = "MenuRtf"
+        resources.ApplyResources(Me.MenuRtf, "MenuRtf")
+        '
         'PanelTop
         '
         Me.PanelTop.Controls.Add(Me.ElevationButton)
@@ -235,6 +284,14 @@ Partial Class MainWindow
     Friend WithEvents MenuConnectionDialog As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents MenuConnectionEditor As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents MenuCultureDialog As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents MenuControls As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents MenuTreeGrid As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents MenuAdvancedTree As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents MenuExpander As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents MenuBackgroundWork As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents MenuBackgroundFailure As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents MenuPrintPreview As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents MenuRtf As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents PanelTop As System.Windows.Forms.Panel
     Friend WithEvents CultureButton As SeldaRio.Forms.CultureSelectionButton
     Friend WithEvents ElevationButton As SeldaRio.Forms.PrivilegeElevationButton

@@ -1,6 +1,10 @@
 Imports System.ComponentModel
+Imports System.Drawing.Printing
 Imports SeldaRio.Forms
 Imports SeldaRio.Logging
+Imports SeldaRio.Printing
+Imports SeldaRio.Strings.Rtf
+Imports SeldaRio.Threading
 
 ''' <summary>
 ''' The example of the SeldaRio library: each menu item opens one of its controls or dialogs with
@@ -154,6 +158,134 @@ Public Class MainWindow
     Private Sub MenuCultureDialog_Click(sender As Object, e As EventArgs) Handles MenuCultureDialog.Click
         Dim dialog As New CultureSelectionDialog
         dialog.ShowDialog()
+    End Sub
+
+    ''' <summary>
+    ''' Runs the made-up filling tasks of the Controls menu.
+    ''' </summary>
+    Friend WithEvents Worker As New NotifyingBackgroundWorker
+
+    ''' <summary>
+    ''' A made-up task: fills a tank in 100 steps, stops when cancelled and fails half way when
+    ''' asked to.
+    ''' </summary>
+    Public Class FillingTask
+        Inherits NotifyingBackgroundWorkerTask
+
+        Public Property Fail As Boolean
+        Public Property StepTime As Integer = 30
+
+        Public Overrides Sub OnDoWork(e As DoWorkEventArgs)
+            SetProgressTotal(100)
+            For i As Integer = 1 To 100
+                If Canceling Then
+                    e.Cancel = True
+                    Exit Sub
+                End If
+                If Fail AndAlso i = 50 Then Throw New InvalidOperationException("The made-up pump P-7 ran dry.")
+                System.Threading.Thread.Sleep(StepTime)
+                SetProgress(i)
+            Next
+            e.Result = "Tank T-1 filled."
+        End Sub
+    End Class
+
+    Private Sub MenuTreeGrid_Click(sender As Object, e As EventArgs) Handles MenuTreeGrid.Click
+        Dim grid As New TreeGridView
+        grid.Columns.Add("Value", "Value")
+        grid.Columns.Add("Unit", "Unit")
+        For Each tank In {"T-1", "T-2"}
+            Dim node As TreeGridNode = grid.Nodes.Add(tank, "Tank " & tank)
+            node.Nodes.Add(tank & "-level", "Level").SubItems.SetValues(Nothing, 42, "%")
+            node.Nodes.Add(tank & "-temperature", "Temperature").SubItems.SetValues(Nothing, 21.5, "°C")
+        Next
+        ' Made-up rule: tank T-1 is being filled, so its branch stays open.
+        AddHandler grid.BeforeTreeCollapse, Sub(s As Object, args As TreeGridViewCancelEventArgs) args.Cancel = args.Node.Text = "Tank T-1"
+        grid.ExpandAll()
+        ShowHosted(grid, MenuTreeGrid.Text)
+    End Sub
+
+    Private Sub MenuAdvancedTree_Click(sender As Object, e As EventArgs) Handles MenuAdvancedTree.Click
+        Dim tree As New AdvancedTreeView With {.MouseMoveEventDispatching = True}
+        For Each valve In {"Valve V-1", "Valve V-2"}
+            Dim node As New AdvancedTreeNode(valve)
+            AddHandler node.MouseEnter, Sub(s As Object, args As EventArgs) LogView.LogMessage("Mouse on " & valve, MessageLogViewEvent.EnumEventType.Debug)
+            AddHandler node.MouseLeave, Sub(s As Object, args As EventArgs) LogView.LogMessage("Mouse off " & valve, MessageLogViewEvent.EnumEventType.Debug)
+            AddHandler node.Click, Sub(s As Object, args As EventArgs) LogView.LogMessage(valve & " clicked")
+            tree.Nodes.Add(node)
+        Next
+        ShowHosted(tree, MenuAdvancedTree.Text)
+    End Sub
+
+    Private Sub MenuExpander_Click(sender As Object, e As EventArgs) Handles MenuExpander.Click
+        Dim panel As New Panel With {.Height = 220}
+        Dim expander As New ButtonExpander With {.Dock = DockStyle.Fill, .ExpenderButtonText = "Tank details"}
+        expander.ExpanderControl.Controls.Add(New Label With {.Text = "Level 42 %, 21.5 °C", .Dock = DockStyle.Bottom})
+        Dim level As New TextBox With {.Dock = DockStyle.Bottom, .Text = "42"}
+        Dim highlighter As New TextChangedColorHighlighter With {.Control = level, .HighlightColor = Color.Yellow}
+        Dim strip As New ToolStrip With {.Dock = DockStyle.Bottom}
+        Dim status As New ToolStripAutoElipsisLabel With {.Text = "Tank T-1 is being filled from the made-up supply line S-3"}
+        Dim stripHighlighter As New ToolStripItemTextChangedColorHighlighter With {.Control = status, .HighlightColor = Color.Yellow}
+        strip.Items.Add(status)
+        panel.Controls.AddRange({expander, level, strip, New ArrowShape With {.Dock = DockStyle.Bottom, .Height = 30, .ArrowDirection = ArrowDirection.Right}})
+        ShowHosted(panel, MenuExpander.Text).Tag = {highlighter, stripHighlighter}
+    End Sub
+
+    Private Sub MenuBackgroundWork_Click(sender As Object, e As EventArgs) Handles MenuBackgroundWork.Click
+        Worker.DoWork(New FillingTask)
+    End Sub
+
+    Private Sub MenuBackgroundFailure_Click(sender As Object, e As EventArgs) Handles MenuBackgroundFailure.Click
+        Worker.DoWork(New FillingTask With {.Fail = True})
+    End Sub
+
+    Private Sub Worker_WorkCompleted(sender As Object, e As RunWorkerCompletedEventArgs) Handles Worker.WorkCompleted
+        If e.Error IsNot Nothing Then
+            LogView.LogMessage(e.Error)
+        ElseIf e.Cancelled Then
+            LogView.LogMessage("Filling cancelled.", MessageLogViewEvent.EnumEventType.Warning)
+        Else
+            LogView.LogMessage(CStr(e.Result), MessageLogViewEvent.EnumEventType.Success)
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' A made-up batch report of three pages.
+    ''' </summary>
+    Public Shared Function BatchReport() As PrintDocument
+        Dim report As New PrintDocument With {.DocumentName = "Batch report"}
+        Dim page As Integer = 0
+        AddHandler report.BeginPrint, Sub(s As Object, args As PrintEventArgs) page = 0
+        AddHandler report.PrintPage, Sub(s As Object, args As PrintPageEventArgs)
+                                         page += 1
+                                         args.Graphics.DrawString("Batch 4711, page " & page & " of 3", New Font(FontFamily.GenericSansSerif, 20), Brushes.Black, args.MarginBounds.Location)
+                                         args.HasMorePages = page < 3
+                                     End Sub
+        Return report
+    End Function
+
+    Private Sub MenuPrintPreview_Click(sender As Object, e As EventArgs) Handles MenuPrintPreview.Click
+        Dim preview As New AdvancedPrintPreviewDialog
+        preview.ShowDialog(BatchReport())
+    End Sub
+
+    ''' <summary>
+    ''' A made-up batch protocol in rich text.
+    ''' </summary>
+    Public Shared Function BatchProtocol() As RtfBuilder
+        Dim protocol As New RtfBuilder(New Font(FontFamily.GenericSansSerif, 10), Color.Black)
+        protocol.AppendLine("Batch 4711", FontStyle.Bold)
+        protocol.Append("Status: ").AppendLine("Fehler beim Rühren {Rührwerk M-3}", Color.Red)
+        protocol.AppendLine("Path C:\Daten\Batches", New Font(FontFamily.GenericMonospace, 9))
+        Return protocol
+    End Function
+
+    Private Sub MenuRtf_Click(sender As Object, e As EventArgs) Handles MenuRtf.Click
+        Dim protocol As RtfBuilder = BatchProtocol()
+        Dim file As String = IO.Path.Combine(IO.Path.GetTempPath(), "batch-4711.rtf")
+        protocol.SaveFile(file)
+        ShowHosted(New RichTextBox With {.Rtf = protocol.ToString()}, MenuRtf.Text)
+        LogView.LogMessage("Saved to " & file & ": " & RtfHelper.RTFtoText(IO.File.ReadAllText(file)).Trim())
     End Sub
 
 End Class

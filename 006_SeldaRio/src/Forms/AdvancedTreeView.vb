@@ -163,17 +163,15 @@ Namespace Forms
 
         Protected Overrides Sub OnMouseLeave(ByVal e As System.EventArgs)
             MyBase.OnMouseLeave(e)
-            ' Leaving the control only drops the tracked node; it makes no OnMouseLeave call to
-            ' that node.
-            If _MouseMoveEventDispatching Then _MouseOverTreeNode = Nothing
+            ' Leaving the control is leaving the tracked node too.
+            If _MouseMoveEventDispatching Then MouseMoveTreeNode(Nothing, Nothing)
         End Sub
 
         Protected Overrides Sub OnMouseMove(ByVal e As System.Windows.Forms.MouseEventArgs)
             MyBase.OnMouseMove(e)
             If _MouseMoveEventDispatching Then
-                _MouseOverTreeNode = Nothing
                 Dim mHit = HitTest(e.Location)
-                If Not mHit.Node Is Nothing Then MouseMoveTreeNode(mHit.Node, e)
+                MouseMoveTreeNode(TryCast(mHit.Node, AdvancedTreeNode), e)
             End If
         End Sub
 
@@ -190,6 +188,7 @@ Namespace Forms
                     _MouseOverTreeNode.OnMouseMove(e)
                 ElseIf Not _MouseOverTreeNode Is Nothing And TreeNode Is Nothing Then
                     _MouseOverTreeNode.OnMouseLeave(New System.EventArgs)
+                    _MouseOverTreeNode = Nothing
                 ElseIf Not _MouseOverTreeNode Is Nothing And Not TreeNode Is Nothing Then
                     If _MouseOverTreeNode.Equals(TreeNode) Then
                         _MouseOverTreeNode.OnMouseMove(e)

@@ -88,7 +88,8 @@ Namespace Forms
                             splitContainer.SplitterDistance = splitContainer.Height - _OriginalHeight
                         End If
                     Else
-                        topControl.Height += _OriginalHeight
+                        ' Grows by the body that Colllapse took off.
+                        topControl.Height += (_OriginalHeight - _ExtenderControl.Height)
                     End If
                 Else
                     Me.Height = _OriginalHeight

@@ -59,17 +59,19 @@ Public Class TreeGridNodeCollection
     End Property
 
     ''' <summary>
-    ''' Descendants are detached before the item itself. Any exception is turned into a False return
-    ''' instead of being thrown.
+    ''' The rows of the item and its descendants leave the grid; the descendants stay under the
+    ''' item, and the item's key is freed. Any exception is turned into a False return instead of
+    ''' being thrown.
     ''' </summary>
     Public Function Remove(ByVal item As TreeGridNode) As Boolean Implements System.Collections.Generic.ICollection(Of TreeGridNode).Remove
         Try
-            For Each subItem As TreeGridNode In item.Nodes
-                Me.Remove(subItem)
-            Next
-            item.TreeGridView = Nothing
+            DetachFromGrid(item)
             _TreeNodeCollection.Remove(item)
-
+            If _Keys IsNot Nothing Then
+                For Each key In _Keys.Where(Function(k) k.Value Is item).Select(Function(k) k.Key).ToList()
+                    _Keys.Remove(key)
+                Next
+            End If
 
             Return True
         Catch ex As Exception
@@ -78,6 +80,13 @@ Public Class TreeGridNodeCollection
         End Try
 
     End Function
+    Private Shared Sub DetachFromGrid(ByVal item As TreeGridNode)
+        For Each subItem As TreeGridNode In item.Nodes
+            DetachFromGrid(subItem)
+        Next
+        item.TreeGridView = Nothing
+    End Sub
+
     <DebuggerStepThrough()> _
     Public Function GetEnumerator() As System.Collections.Generic.IEnumerator(Of TreeGridNode) Implements System.Collections.Generic.IEnumerable(Of TreeGridNode).GetEnumerator
         'use GetEnumerator2 to get a non type safe enumerator

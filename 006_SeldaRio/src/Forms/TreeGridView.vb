@@ -318,7 +318,10 @@ Public Class TreeGridView
     End Sub
 
     Private Sub _TreeView_BeforeSelect(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeViewCancelEventArgs) Handles _TreeView.BeforeSelect
-        RaiseEvent BeforeNodeSelect(Me, New TreeGridViewCancelEventArgs(CType(e.Node, TreeGridNode), e.Cancel, e.Action))
+        ' A handler's Cancel is handed back to the tree.
+        Dim args As New TreeGridViewCancelEventArgs(CType(e.Node, TreeGridNode), e.Cancel, e.Action)
+        RaiseEvent BeforeNodeSelect(Me, args)
+        e.Cancel = args.Cancel
     End Sub
 
     Private Sub SubItems_SelectionChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles SubItems.SelectionChanged
@@ -380,11 +383,17 @@ Public Class TreeGridView
     End Sub
 
     Private Sub _TreeView_BeforeExpand(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeViewCancelEventArgs) Handles _TreeView.BeforeExpand
-        RaiseEvent BeforeTreeExpand(Me, New TreeGridViewCancelEventArgs(e))
+        ' A handler's Cancel is handed back to the tree.
+        Dim args As New TreeGridViewCancelEventArgs(e)
+        RaiseEvent BeforeTreeExpand(Me, args)
+        e.Cancel = args.Cancel
     End Sub
 
     Private Sub _TreeView_BeforeCollapse(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeViewCancelEventArgs) Handles _TreeView.BeforeCollapse
-        RaiseEvent BeforeTreeCollapse(Me, New TreeGridViewCancelEventArgs(e))
+        ' A handler's Cancel is handed back to the tree.
+        Dim args As New TreeGridViewCancelEventArgs(e)
+        RaiseEvent BeforeTreeCollapse(Me, args)
+        e.Cancel = args.Cancel
     End Sub
 
     Private Sub _TreeView_AfterCollapse(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeViewEventArgs) Handles _TreeView.AfterCollapse

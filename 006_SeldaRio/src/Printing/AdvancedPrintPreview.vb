@@ -156,10 +156,9 @@ Public Class AdvancedPrintPreview
     End Sub
 
     Private Function PageSize() As Size
-        If _doc Is Nothing Then Return Size.Empty
-        ' Page bounds are in hundredths of an inch; the screen shows 96 pixels per inch.
-        Dim bounds As Rectangle = _doc.DefaultPageSettings.Bounds
-        Return New Size(CInt(bounds.Width * 0.96), CInt(bounds.Height * 0.96))
+        If _pages.Count = 0 Then Return Size.Empty
+        ' Rendered pages measure in hundredths of an inch; the screen shows 96 pixels per inch.
+        Return New Size(CInt(_pages(0).Width * 0.96), CInt(_pages(0).Height * 0.96))
     End Function
 
     Protected Overrides Sub OnResize(ByVal e As EventArgs)

@@ -164,6 +164,7 @@ Public Class RichTextPrintDocument
 
     Protected Overrides Sub OnBeginPrint(ByVal e As System.Drawing.Printing.PrintEventArgs)
         _PrintPos = 0
+        _CurrentPage = 0
         MyBase.OnBeginPrint(e)
     End Sub
 

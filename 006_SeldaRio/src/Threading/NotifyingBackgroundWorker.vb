@@ -84,7 +84,8 @@ Public Class NotifyingBackgroundWorker
 
     Private Sub Onworker_DoWork(ByVal sender As Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles _worker.DoWork
         ' Catching here leaves the BackgroundWorker's e.Error Nothing, so e.Result can be read at
-        ' completion; the exception travels in _error instead.
+        ' completion; the exception travels in _error instead, cleared for each run.
+        _error = Nothing
         Try
             _work.DoWork(e)
         Catch ex As Exception
@@ -94,9 +95,9 @@ Public Class NotifyingBackgroundWorker
 
     Private Sub Onworker_RunWorkerCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles _worker.RunWorkerCompleted
         ' Closing first means WorkCompleted handlers run with the window gone. Reading Result of
-        ' the raised args throws when its Error is set.
+        ' the raised args throws when its Error is set; a cancelled run has no Result to read.
         CloseForm()
-        RaiseEvent WorkCompleted(Me, New System.ComponentModel.RunWorkerCompletedEventArgs(e.Result, Me._error, e.Cancelled))
+        RaiseEvent WorkCompleted(Me, New System.ComponentModel.RunWorkerCompletedEventArgs(If(e.Cancelled, Nothing, e.Result), Me._error, e.Cancelled))
     End Sub
 
     Private Sub CloseForm()

@@ -58,10 +58,13 @@ Public MustInherit Class NotifyingBackgroundWorkerTask
         ' Clears any cancel requested before the run started.
         Me._Canceling = False
         Me._CancelHandle.Set()
-        OnDoWork(e)
-        ' Wakes any EndCancel waiting for the task to stop.
-        Me._Canceling = False
-        Me._CancelHandle.Set()
+        Try
+            OnDoWork(e)
+        Finally
+            ' Wakes any EndCancel waiting for the task to stop, also when the task failed.
+            Me._Canceling = False
+            Me._CancelHandle.Set()
+        End Try
     End Sub
 
     Public MustOverride Sub OnDoWork(ByVal e As System.ComponentModel.DoWorkEventArgs)

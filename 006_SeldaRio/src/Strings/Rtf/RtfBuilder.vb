@@ -851,7 +851,13 @@ Namespace Strings.Rtf
       Dim str As String = value.Replace("\", "\\")
       str = str.Replace("}", "\}")
       str = str.Replace("{", "\{")
-      Return str
+      ' Characters beyond ASCII are written as \uN? (N the signed UTF-16 code, ? for readers
+      ' without Unicode), since the document declares code page 1252.
+      Dim safe As New System.Text.StringBuilder
+      For Each c As Char In str
+        If AscW(c) < 128 Then safe.Append(c) Else safe.Append("\u" & CShort(If(AscW(c) > 32767, AscW(c) - 65536, AscW(c))) & "?")
+      Next
+      Return safe.ToString()
     End Function
 
 #End Region

@@ -7,7 +7,7 @@ Namespace Strings.Rtf
   Public Class RtfHelper
 
     ' Static RegEx's
-    Private Shared RTFtoTextRegEx As New Regex("\{\*?\\[^{}]+}|[{}]|\\\n?[A-Za-z]+\n?(?:-?\d+)?[ ]?", RegexOptions.Compiled)
+    Private Shared RTFtoTextRegEx As New Regex("\\[\\{}]|\\u(-?\d+)\??|\{\*?\\[^{}]+}|[{}]|\\\n?[A-Za-z]+\n?(?:-?\d+)?[ ]?", RegexOptions.Compiled)
 
     Private Shared FindRtfHexIdentifiersRegEx As New Regex("\\'[0-9a-fA-F][0-9a-fA-F]", RegexOptions.Compiled)
 
@@ -18,7 +18,13 @@ Namespace Strings.Rtf
     ''' <returns>String</returns>
     ''' <remarks></remarks>
     Public Shared Function RTFtoText(ByVal RTF As String) As String
-      Return RTFtoTextRegEx.Replace(UnescapeRTF(RTF), "")
+      ' Control words and groups are stripped first; escaped \\ \{ \} stay for UnescapeRTF, and
+      ' \uN? becomes its character.
+      Return UnescapeRTF(RTFtoTextRegEx.Replace(RTF, Function(m As Match) As String
+                                                         If m.Groups(1).Success Then Return ChrW(CInt(m.Groups(1).Value) And &HFFFF)
+                                                         If m.Length = 2 AndAlso m.Value(0) = "\"c AndAlso "\{}".Contains(m.Value(1)) Then Return m.Value
+                                                         Return ""
+                                                       End Function))
     End Function
 
     ''' <summary>
