@@ -56,7 +56,7 @@ Public Class ApplicationSettings
         Me.AddPropertyToIgnore(GetType(BasicSettings), NameOf(BasicSettings.BX_Text_0))
         Me.AddPropertyToIgnore(GetType(BasicSettings), NameOf(BasicSettings.BX_Text_1))
         Me.AddPropertyToIgnore(GetType(BasicSettings), NameOf(BasicSettings.BX_Text_2))
-        Me.AddPropertyToIgnore(GetType(BasicSettings), NameOf(BasicSettings.SQL))
+        Me.AddPropertyToIgnore(GetType(BasicSettings), NameOf(BasicSettings.BatchConfigConnection))
     End Sub
 
     Protected Overrides Function OnBeforeNewFileCreated() As Boolean
@@ -86,7 +86,7 @@ Public Class ApplicationSettings
     End Sub
 
     Protected Overrides Sub OnAfterRepairFileFailed(ex As Exception)
-        Log.Info("Failed to repair Engineering Tools Settings. {0}", ex)
+        Log.Error("Failed to repair Engineering Tools Settings. {0}", ex)
         MyBase.OnAfterRepairFileFailed(ex)
     End Sub
 

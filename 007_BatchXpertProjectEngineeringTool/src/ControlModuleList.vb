@@ -714,7 +714,7 @@ Public Class ControlModuleList
             ' Replaces the text that the base constructor set from the enum name.
             Me.ListViewItem.Text = "All"
             ' Builds a bold font from the current font's family and size.
-            Me.ListViewItem.Font = New Font(Me.ListViewItem.Font.FontFamily.ToString, Me.ListViewItem.Font.Size, FontStyle.Bold)
+            Me.ListViewItem.Font = New Font(Me.ListViewItem.Font.FontFamily.Name, Me.ListViewItem.Font.Size, FontStyle.Bold)
         End Sub
         Public Overrides Function ToString() As String
             Return "All"

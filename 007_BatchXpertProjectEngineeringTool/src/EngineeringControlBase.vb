@@ -45,6 +45,13 @@ Public Class EngineeringControlBase
     Public Event SettingsChanged As EventHandler(Of EventArgs)
 
     ''' <summary>
+    ''' Raises SettingsChanged; the main window calls it after the settings were changed and saved.
+    ''' </summary>
+    Public Sub OnSettingsChanged()
+        RaiseEvent SettingsChanged(Me, EventArgs.Empty)
+    End Sub
+
+    ''' <summary>
     ''' Handlers are attached before RunWorkerAsync so no early log message or completion is lost;
     ''' ShowDialog then blocks until the dialog closes.
     ''' </summary>

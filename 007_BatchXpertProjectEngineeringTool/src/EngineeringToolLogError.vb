@@ -59,6 +59,10 @@ Public Class EngineeringToolLogError
     End Property
 #End Region
 
-
+#Region "Public Methods"
+    Public Overrides Function ToString() As String
+        Return String.Format("{0}: {1}: {2}", Me.ToolType, Me.ToolStep, Me.Message)
+    End Function
+#End Region
 
 End Class

@@ -9,14 +9,14 @@ Public Class SimaticV5xSettings
     ''' </summary>
     Sub New()
         DataBlockSettings = New SimaticV5xDataBlockSettings
-        TransIOSettings = New SimaticV5xTransIOSettings
+        TransIOSettings = New SimaticTia1500.SimaticTIA1500TransIOSettings
     End Sub
 
     <Category("Simatic V5.x")>
     Public Property DataBlockSettings() As SimaticV5xDataBlockSettings
 
     <Category("Simatic V5.x")>
-    Public Property TransIOSettings() As SimaticV5xTransIOSettings
+    Public Property TransIOSettings() As SimaticTia1500.SimaticTIA1500TransIOSettings
 
 End Class
 End Namespace
