@@ -85,17 +85,18 @@ Public Module Programs
     End Sub
 
     ''' <summary>
-    ''' From now on closes every message box as soon as it shows and adds its text to the list.
+    ''' From now on closes every message box as soon as it shows (with the answer, if one is given)
+    ''' and adds its text to the list.
     ''' Returns the timer that does it, to be stopped by the test.
     ''' </summary>
-    Public Function CloseMessageBoxes(ByVal texts As List(Of String)) As Timer
+    Public Function CloseMessageBoxes(ByVal texts As List(Of String), Optional ByVal answer As DialogResult = DialogResult.None) As Timer
         Dim timer As New Timer With {.Interval = 100}
         AddHandler timer.Tick, Sub()
                                    For Each box In Application.OpenForms.Cast(Of Form)().Where(Function(f) f.GetType().Name = "MessageBoxForm" AndAlso f.Visible).ToList()
                                        SyncLock texts
                                            texts.Add(CStr(box.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(box)))
                                        End SyncLock
-                                       box.Close()
+                                       If answer = DialogResult.None Then box.Close() Else box.DialogResult = answer
                                    Next
                                End Sub
         timer.Start()

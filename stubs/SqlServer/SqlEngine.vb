@@ -1,6 +1,6 @@
 ' Part of the SQL Server stand-in: runs T-SQL batches on SQLite. It rewrites only what SQLite
 ' lacks and the suite's SQL uses: dbo and three-part names (other databases are attached), TOP,
-' INSERT without INTO, 0x literals, some T-SQL functions, IDENTITY, IF [NOT] EXISTS ... ELSE, BACKUP/RESTORE/CREATE/DROP DATABASE,
+' INSERT without INTO, 0x literals, some T-SQL functions, IDENTITY, IF [NOT] EXISTS ... ELSE, DELETEs one after the other without semicolons, BACKUP/RESTORE/CREATE/DROP DATABASE,
 ' and the catalog views sys.databases / sysdatabases and INFORMATION_SCHEMA.
 Imports System.Text.RegularExpressions
 Imports Mono.Data.Sqlite
@@ -143,11 +143,26 @@ Public Class SqlEngine
         text = Regex.Replace(text, "^\s*GO\s*$", ";", RegexOptions.IgnoreCase Or RegexOptions.Multiline)
         ' SqlClient sends "SELECT ... SET FMTONLY OFF" without a semicolon between.
         text = Regex.Replace(text, "\bSET\s+(FMTONLY|NO_BROWSETABLE)\s+(ON|OFF)\b", ";$0;", RegexOptions.IgnoreCase)
+        Dim depth As Integer = 0
         For Each part In Tokens(text)
             If part = ";" Then
                 statements.Add(current.ToString())
                 current.Clear()
+            ElseIf depth = 0 AndAlso Not {"'", "N'", "[", """", "--", "/*"}.Any(Function(p) part.StartsWith(p)) Then
+                ' T-SQL runs statements written one after the other: a DELETE at the top level
+                ' starts a new one, unless it is the branch of an IF.
+                Dim pieces As String() = Regex.Split(part, "(?=\bDELETE\s+FROM\b)", RegexOptions.IgnoreCase)
+                For i As Integer = 0 To pieces.Length - 1
+                    If i > 0 AndAlso current.ToString().Trim() <> "" AndAlso Not Regex.IsMatch(current.ToString(), "^\s*IF\b", RegexOptions.IgnoreCase) Then
+                        statements.Add(current.ToString())
+                        current.Clear()
+                    End If
+                    current.Append(pieces(i))
+                Next
+                If part = "(" Then depth += 1
             Else
+                If part = "(" Then depth += 1
+                If part = ")" Then depth -= 1
                 current.Append(part)
             End If
         Next
@@ -174,9 +189,9 @@ Public Class SqlEngine
             If chosen.Trim() <> "" Then Execute(chosen, results)
             Return
         End If
-        m = Regex.Match(statement, "^\s*(BACKUP|RESTORE)\s+DATABASE\s+\[?(\w+)\]?\s+(?:TO|FROM)\s+DISK\s*=\s*N?'([^']*)'", Options)
+        m = Regex.Match(statement, "^\s*(BACKUP|RESTORE)\s+DATABASE\s+\[?(\w+)\]?\s+(?:TO|FROM)\s+DISK\s*=\s*(?:N?'([^']*)'|(@\w+))", Options)
         If m.Success Then
-            Backup(m.Groups(1).Value.ToUpper() = "BACKUP", m.Groups(2).Value, m.Groups(3).Value)
+            Backup(m.Groups(1).Value.ToUpper() = "BACKUP", m.Groups(2).Value, If(m.Groups(4).Success, CStr(_parameters(m.Groups(4).Value)), m.Groups(3).Value))
             results.Add(New StatementResult)
             Return
         End If
@@ -324,6 +339,8 @@ Public Class SqlEngine
         ' Names: db.dbo.table and db..table, then dbo.table.
         sql = Regex.Replace(sql, "(?<![\w\]\.])\[?(\w+)\]?\.(?:\[?dbo\]?)?\.", Function(n) Attach(n.Groups(1).Value) & ".", Options)
         sql = Regex.Replace(sql, "(?<![\w\]\.])\[?dbo\]?\.", "", Options)
+        ' LIMIT is a keyword of SQLite only: as a T-SQL name it is quoted.
+        sql = Regex.Replace(sql, "(?<![\[\w@])LIMIT(?![\]\w])", "[LIMIT]", Options)
         ' TOP n becomes LIMIT n.
         Dim top As Match = Regex.Match(sql, "^(\s*SELECT\s+(?:DISTINCT\s+)?)TOP\s*\(?\s*(\d+)\s*\)?", Options)
         If top.Success Then
@@ -383,7 +400,13 @@ Public Class SqlEngine
                 While reader.Read()
                     Dim row(reader.FieldCount - 1) As Object
                     For i As Integer = 0 To reader.FieldCount - 1
-                        row(i) = If(reader.IsDBNull(i), DBNull.Value, reader.GetValue(i))
+                        ' A date column may hold a date written as text in another format ('02.12.2015'):
+                        ' Sqlite reads only its own, so that text is passed on for ToDate.
+                        Try
+                            row(i) = If(reader.IsDBNull(i), DBNull.Value, reader.GetValue(i))
+                        Catch ex As FormatException
+                            row(i) = reader.GetString(i)
+                        End Try
                     Next
                     result.Rows.Add(row)
                 End While

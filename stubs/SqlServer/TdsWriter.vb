@@ -292,6 +292,14 @@ Public Class TdsReader
                 If value Is Nothing Then Return DBNull.Value
                 If Not isText Then Return value
                 Return If(type = &HE7 OrElse type = &HEF, Encoding.Unicode.GetString(value), Encoding.Default.GetString(value))
+            Case &H63, &H23, &H22
+                ' NTEXT, TEXT, IMAGE: long length, collation of the texts, then the long value.
+                Take(4)
+                If type <> &H22 Then Take(5)
+                Dim length As Integer = BitConverter.ToInt32(Take(4), 0)
+                If length = -1 Then Return DBNull.Value
+                Dim value As Byte() = Take(length)
+                Return If(type = &H63, Encoding.Unicode.GetString(value), If(type = &H23, CObj(Encoding.Default.GetString(value)), value))
             Case Else
                 Throw New NotSupportedException("Parameter type 0x" & type.ToString("X2"))
         End Select

@@ -24,11 +24,13 @@ Public Class MessageLogViewEvent
     End Property
 
     Public Enum EnumEventType
-        [Error]
-        Success
-        Info
-        Debug
-        Warning
+        [Error] = 0
+        Success = 1
+        Information = 2
+        Info = 2
+        SimpleUserInfo = 2
+        Debug = 3
+        Warning = 4
     End Enum
 
     Public Overloads Property EventType() As EnumEventType

@@ -7,6 +7,21 @@ Namespace SQL
 Public Class SQLTools
 
     ''' <summary>
+    ''' Writes a full backup of the database of connectionString (its Initial Catalog) into
+    ''' fileName, on the machine of the server.
+    ''' </summary>
+    Public Shared Sub BackupDatabaseToFile(ByVal connectionString As String, ByVal fileName As String)
+        Dim database As String = New SqlConnectionStringBuilder(connectionString).InitialCatalog
+        Using connection As New SqlConnection(connectionString)
+            connection.Open()
+            Using command As New SqlCommand(String.Format("BACKUP DATABASE [{0}] TO DISK = @file", database.Replace("]", "]]")), connection)
+                command.Parameters.AddWithValue("@file", fileName)
+                command.ExecuteNonQuery()
+            End Using
+        End Using
+    End Sub
+
+    ''' <summary>
     ''' Restores the SQL Server backup bakFileName on the server of connectionString as a database
     ''' whose data file is mdfFile (log file beside it, .ldf), then detaches it, so the files can be
     ''' copied into a project. databaseName defaults to the name of mdfFile.

@@ -27,7 +27,8 @@ Public Class BDETestDataBuilder
     End Property
 
     ''' <summary>
-    ''' A fresh builder hands out 1000000 as its first PRID. After ClearData it restarts at 1.
+    ''' A fresh builder hands out 1000000, or the PRID after the highest stored one, as its first PRID.
+    ''' After ClearData it restarts at 1.
     ''' </summary>
     Private _PRID As Integer = 999999
 
@@ -65,6 +66,7 @@ Public Class BDETestDataBuilder
     Public Sub CreateBdeDataForRecipe(BatchArea As Integer, RecipeNo As Integer, BatchNo As Integer)
 
         Dim recipe As BatchConfiguration.Recipe = BatchConfiguration.Recipe.GetRecipe(_bc, RecipeNo, BatchArea)
+        ContinueNumbering()
 
         Dim repw As New BatchRepWriter(_bde)
 
@@ -93,6 +95,24 @@ Public Class BDETestDataBuilder
             Next
         Next
 
+    End Sub
+
+    ''' <summary>
+    ''' Numbering goes on after the highest PRID and telegram already stored, so a later run, or
+    ''' another builder, does not reuse them.
+    ''' </summary>
+    Private Sub ContinueNumbering()
+        Try
+            _bde.SQLConnection.Open()
+            Dim cmd As New SqlClient.SqlCommand("Select MAX(PRID) from BDE_CHARGE", _bde.SQLConnection)
+            Dim max As Object = cmd.ExecuteScalar()
+            If Not TypeOf max Is DBNull Then _PRID = Math.Max(_PRID, CInt(max))
+            cmd = New SqlClient.SqlCommand("Select MAX(TELEGR_NO) from BDE_VAL", _bde.SQLConnection)
+            max = cmd.ExecuteScalar()
+            If Not TypeOf max Is DBNull Then _TelegramID = Math.Max(_TelegramID, CInt(max))
+        Finally
+            _bde.SQLConnection.Close()
+        End Try
     End Sub
 
     Public Property RandomizeParameterValues As Boolean = True

@@ -76,8 +76,8 @@ Public Class BatchTraceTestDataBuilder
                                                                            ,[TRANSFER_TYPE])
                                                                         VALUES
                                                                            ({0}
-                                                                           ,{1}
-                                                                           ,{2}
+                                                                           ,@TIME_ID_START
+                                                                           ,@TIME_ID_END
                                                                            ,{3}
                                                                            ,1
                                                                            ,{4}
@@ -243,8 +243,10 @@ Public Class BatchTraceTestDataBuilder
         Dim localTransId = TransID
         Dim randMatType As String = TestMaterialTypes(Rnd.Next(TestMaterialTypes.Length))
         ' The material text is the type plus the transfer ID, e.g. "Hops12", and VAL is 0 to 99.
-        Dim query = String.Format(InsertBatchTransferQuery, TelegramID, Now.ToShortDateString(), Now.AddMinutes(5).ToShortDateString(), localTransId, SourcePrid, DesPrid, randMatType, randMatType & localTransId, Rnd.Next(100), TransferType)
+        Dim query = String.Format(InsertBatchTransferQuery, TelegramID, Nothing, Nothing, localTransId, SourcePrid, DesPrid, randMatType, randMatType & localTransId, Rnd.Next(100), TransferType)
         Dim cmd As New SqlClient.SqlCommand(query, _bde.SQLConnection)
+        cmd.Parameters.AddWithValue("@TIME_ID_START", Now)
+        cmd.Parameters.AddWithValue("@TIME_ID_END", Now.AddMinutes(5))
         cmd.ExecuteNonQuery()
     End Sub
 

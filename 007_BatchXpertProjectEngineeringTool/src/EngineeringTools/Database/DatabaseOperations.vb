@@ -36,7 +36,7 @@ Public Class DatabaseOperations
         If Not Microsoft.VisualBasic.FileIO.FileSystem.DirectoryExists(Microsoft.VisualBasic.FileIO.FileSystem.GetParentPath(sDestinationFullFilePath)) Then
             Microsoft.VisualBasic.FileIO.FileSystem.CreateDirectory(Microsoft.VisualBasic.FileIO.FileSystem.GetParentPath(sDestinationFullFilePath))
         End If
-        SQLTools.BackupDatabaseToFile(Settings.BatchConfigConnection.ConnectionString, sDestinationFullFilePath)
+        SQLTools.BackupDatabaseToFile(Settings.BatchConfigConnectionString, sDestinationFullFilePath)
         Log("Backup Created at: " & sDestinationFullFilePath)
     End Sub
 
@@ -46,7 +46,7 @@ Public Class DatabaseOperations
         If Not Microsoft.VisualBasic.FileIO.FileSystem.DirectoryExists(Microsoft.VisualBasic.FileIO.FileSystem.GetParentPath(sDestinationFullFilePath)) Then
             Microsoft.VisualBasic.FileIO.FileSystem.CreateDirectory(Microsoft.VisualBasic.FileIO.FileSystem.GetParentPath(sDestinationFullFilePath))
         End If
-        SQLTools.BackupDatabaseToFile(Settings.BDEConnection.ConnectionString, sDestinationFullFilePath)
+        SQLTools.BackupDatabaseToFile(Settings.BDEConnectionString, sDestinationFullFilePath)
         Log("Backup Created at: " & sDestinationFullFilePath)
     End Sub
 

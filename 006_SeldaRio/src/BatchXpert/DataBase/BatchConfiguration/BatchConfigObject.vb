@@ -1,0 +1,176 @@
+Namespace BatchXpert.DataBase.BatchConfiguration
+''' <summary>
+''' One row of a BatchConfig table as a part of the plant model, with the object it belongs to
+''' (a class's area, a phase's class, ...).
+''' </summary>
+Public MustInherit Class BatchConfigObject
+
+    Public ReadOnly Property BatchConfig As BatchConfig
+    ''' <summary>The row of the object; its columns are the table's.</summary>
+    Public ReadOnly Property Data As DataRow
+    Public ReadOnly Property Parent As BatchConfigObject
+
+    Public ReadOnly Property No As Integer
+        Get
+            Return CInt(Data("NO"))
+        End Get
+    End Property
+
+    ''' <summary>The NAME of the row, or its CODE where the table has no NAME.</summary>
+    Public ReadOnly Property Name As String
+        Get
+            Return Convert.ToString(Data(If(Data.Table.Columns.Contains("NAME"), "NAME", "CODE")))
+        End Get
+    End Property
+
+    Public Overrides Function ToString() As String
+        Return Name
+    End Function
+
+    Friend Shared Function Read(Of T As {BatchConfigObject, New})(ByVal bc As BatchConfig, ByVal parent As BatchConfigObject, ByVal table As String, ByVal filter As String, Optional ByVal sort As String = "NO") As List(Of T)
+        Dim result As New List(Of T)
+        For Each row In bc.Rows(table, filter, sort)
+            Dim item As New T
+            item._BatchConfig = bc
+            item._Data = row
+            item._Parent = parent
+            result.Add(item)
+        Next
+        Return result
+    End Function
+End Class
+
+Public Class PLC
+    Inherits BatchConfigObject
+
+    Private Function Modules(Of T As {ControlModules.DatabaseControlModuleBase, New})(ByVal table As String) As List(Of T)
+        Return Read(Of T)(BatchConfig, Me, table, "BC_PLC_NO = " & No)
+    End Function
+
+    Public Function GetActuators() As List(Of ControlModules.Act)
+        Return Modules(Of ControlModules.Act)("BC_ACT")
+    End Function
+    Public Function GetDigitalInputs() As List(Of ControlModules.DIn)
+        Return Modules(Of ControlModules.DIn)("BC_DIN")
+    End Function
+    Public Function GetAnalogInputs() As List(Of ControlModules.AIn)
+        Return Modules(Of ControlModules.AIn)("BC_AIN")
+    End Function
+    Public Function GetRegulators() As List(Of ControlModules.PID)
+        Return Modules(Of ControlModules.PID)("BC_PID")
+    End Function
+    Public Function GetCounters() As List(Of ControlModules.Counter)
+        Return Modules(Of ControlModules.Counter)("BC_COUNTER")
+    End Function
+    Public Function GetMessages() As List(Of ControlModules.Msg)
+        Return Modules(Of ControlModules.Msg)("BC_MSG")
+    End Function
+    Public Function GetSwitches() As List(Of ControlModules.Switch)
+        Return Modules(Of ControlModules.Switch)("BC_SWITCH")
+    End Function
+    Public Function GetUnits() As List(Of Unit)
+        Return Read(Of Unit)(BatchConfig, Me, "BC_UNITS", "BC_PLC_NO = " & No)
+    End Function
+End Class
+
+Public Class BatchArea
+    Inherits BatchConfigObject
+
+    Public Function GetClasses() As List(Of [Class])
+        Return Read(Of [Class])(BatchConfig, Me, "BC_CLASSES", "BC_AREA_NO = " & No)
+    End Function
+End Class
+
+Public Class [Class]
+    Inherits BatchConfigObject
+
+    Public Function GetPhases() As List(Of Phase)
+        Return Read(Of Phase)(BatchConfig, Me, "BC_PHASES", "BC_CLASS_NO = " & No)
+    End Function
+
+    Public Function GetProperties() As List(Of [Property])
+        Return Read(Of [Property])(BatchConfig, Me, "BC_PROPERTIES", "BC_CLASS_NO = " & No)
+    End Function
+
+    Public ReadOnly Property Units As List(Of Unit)
+        Get
+            Return Read(Of Unit)(BatchConfig, Me, "BC_UNITS", "BC_CLASS_NO = " & No)
+        End Get
+    End Property
+End Class
+
+''' <summary>A phase of a class; NO counts within the class, ID is unique.</summary>
+Public Class Phase
+    Inherits BatchConfigObject
+
+    Public ReadOnly Property ID As Integer
+        Get
+            Return CInt(Data("ID"))
+        End Get
+    End Property
+
+    Public Function GetParameters() As List(Of Parameter)
+        Return Read(Of Parameter)(BatchConfig, Me, "BC_PARAMS", String.Format("BC_CLASS_NO = {0} AND BC_PHASE_NO = {1}", Data("BC_CLASS_NO"), No))
+    End Function
+End Class
+
+Public Class Parameter
+    Inherits BatchConfigObject
+
+    Public ReadOnly Property ID As Integer
+        Get
+            Return CInt(Data("ID"))
+        End Get
+    End Property
+
+    ''' <summary>The enumeration of the values, 0 for a numeric parameter.</summary>
+    Public ReadOnly Property EnumNo As Integer
+        Get
+            Return If(Data.IsNull("ENUM_NO"), 0, CInt(Data("ENUM_NO")))
+        End Get
+    End Property
+
+    Public ReadOnly Property MinValue As Double
+        Get
+            Return CDbl(Data("MIN_VALUE"))
+        End Get
+    End Property
+
+    Public ReadOnly Property MaxValue As Double
+        Get
+            Return CDbl(Data("MAX_VALUE"))
+        End Get
+    End Property
+End Class
+
+Public Class [Property]
+    Inherits BatchConfigObject
+
+    Public ReadOnly Property ID As Integer
+        Get
+            Return CInt(Data("ID"))
+        End Get
+    End Property
+End Class
+
+Public Class Unit
+    Inherits BatchConfigObject
+
+    Public ReadOnly Property Plc As PLC
+        Get
+            Return Read(Of PLC)(BatchConfig, Nothing, "BC_PLC", "NO = " & CInt(Data("BC_PLC_NO"))).Single
+        End Get
+    End Property
+End Class
+
+''' <summary>One value of an enumeration (BC_ENUMS), with its texts.</summary>
+Public Class Enumeration
+    Inherits BatchConfigObject
+
+    Public ReadOnly Property Value As Integer
+        Get
+            Return CInt(Data("VALUE"))
+        End Get
+    End Property
+End Class
+End Namespace

@@ -1,0 +1,57 @@
+Imports BatchXpert_Project_Engineering_Tool
+Imports SeldaRio.BatchXpert.Configuration
+
+Namespace EngineeringTool
+    ''' <summary>
+    ''' BatchConfig and BDE on the SQL Server stand-in, made from the shipped schema, holding a small
+    ''' made-up plant: two PLCs with control modules, two areas with classes, phases, parameters and
+    ''' recipes. The installation's settings and the engineering tool's connections point at them.
+    ''' </summary>
+    Public Class BatchXpertDatabases
+        Implements IDisposable
+
+        Public ReadOnly Server As New SqlServerStandIn()
+        Public ReadOnly Folder As String = Programs.NewTempFolder()
+
+        Public Sub New()
+            Dim schema As String = Path.Combine(Programs.Root, "006_SeldaRio", "src", "BatchXpert", "DataBase")
+            Server.Execute("BatchConfig", IO.File.ReadAllText(Path.Combine(schema, "BatchConfig.sql")),
+                "INSERT INTO BC_PLC (NO, NAME) VALUES (1, 'Brewhouse'), (2, 'Cellar')",
+                "INSERT INTO BC_LIMITS (NO, DESCRIPTION, LIMIT) VALUES (1, 'Areas', 10), (6, 'Steps', 16), (7, 'Parameters', 20)",
+                "INSERT INTO BC_ACT (NO, BC_PLC_NO, CODE) VALUES (1, 1, 'V101'), (2, 1, 'V102'), (3, 1, 'P101'), (1, 2, 'V201')",
+                "INSERT INTO BC_DIN (NO, BC_PLC_NO, CODE) VALUES (1, 1, 'LS101'), (2, 1, 'LS102')",
+                "INSERT INTO BC_AIN (NO, BC_PLC_NO, CODE) VALUES (1, 1, 'TT101'), (1, 2, 'TT201'), (2, 2, 'PT201')",
+                "INSERT INTO BC_PID (NO, BC_PLC_NO, CODE) VALUES (1, 1, 'TC101')",
+                "INSERT INTO BC_COUNTER (NO, BC_PLC_NO, CODE) VALUES (1, 2, 'FQ201')",
+                "INSERT INTO BC_MSG (NO, BC_PLC_NO, CODE) VALUES (1, 1, 'M1'), (2, 2, 'M2')",
+                "INSERT INTO BC_AREAS (NO, NAME, TEXT_0, TEXT_1, TEXT_2) VALUES (1, 'Brewhouse', 'Sudhaus', 'Brewhouse', 'Brasserie'), (2, 'Cellar', 'Keller', 'Cellar', 'Cave')",
+                "INSERT INTO BC_CLASSES (NO, BC_AREA_NO, NAME, TEXT_0) VALUES (1, 1, 'Mash', 'Maische'), (2, 1, 'Lauter', 'Laeutern'), (3, 2, 'Tank', 'Tank')",
+                "INSERT INTO BC_UNITS (NO, BC_PLC_NO, BC_CLASS_NO, CODE) VALUES (1, 1, 1, 'MashTun'), (2, 1, 2, 'Lauter1'), (3, 2, 3, 'Tank1')",
+                "INSERT INTO BC_PHASES (BC_CLASS_NO, NO, NAME, TEXT_0) VALUES (1, 1, 'Fill', 'Fuellen'), (1, 2, 'Heat', 'Heizen'), (2, 1, 'Lauter', 'Laeutern'), (3, 1, 'Ferment', 'Gaeren')",
+                "INSERT INTO BC_PARAMS (BC_CLASS_NO, BC_PHASE_NO, NO, NAME, TEXT_0, ENUM_NO, MIN_VALUE, MAX_VALUE) VALUES (1, 1, 1, 'Volume', 'Menge', 0, 0, 500), (1, 2, 1, 'Temperature', 'Temperatur', 0, 20, 78), (1, 2, 2, 'Mode', 'Modus', 1, 0, 0)",
+                "INSERT INTO BC_PROPERTIES (BC_CLASS_NO, NO, NAME, TEXT_0) VALUES (1, 1, 'Capacity', 'Kapazitaet')",
+                "INSERT INTO BC_ENUMS (ENUM_NO, VALUE, TEXT_0) VALUES (1, 1, 'Langsam'), (1, 2, 'Schnell')",
+                "INSERT INTO BC_RECIPE_TEXT (NO, BC_AREA_NO, NAME) VALUES (1, 1, 'Pils')",
+                "INSERT INTO BC_RECIPES (RECIPE_NO, BC_AREA_NO, BC_CLASS_NO) VALUES (1, 1, 1), (1, 1, 2)",
+                "INSERT INTO BC_STEP_PHASES (RECIPE_NO, BC_AREA_NO, BC_CLASS_NO, STEP_NO, BC_PHASE_NO) VALUES (1, 1, 1, 1, 1), (1, 1, 1, 2, 2), (1, 1, 2, 1, 1)",
+                "INSERT INTO BC_STEP_SETPOINTS (RECIPE_NO, BC_AREA_NO, BC_CLASS_NO, STEP_NO, BC_PARAM_NO, VALUE) VALUES (1, 1, 1, 1, 1, 300), (1, 1, 1, 2, 1, 64), (1, 1, 1, 2, 2, 2)")
+            Server.Execute("BDE", IO.File.ReadAllText(Path.Combine(schema, "BDE.sql")))
+            With GeneralBatchXpertSettings.Instance
+                .BatchConfigConnection = Server.ConnectionString("BatchConfig")
+                .BdeConnection = Server.ConnectionString("BDE")
+                .DataBaseBackupPath = Path.Combine(Folder, "Backup") & "/"
+                .EngineeringPath = Path.Combine(Folder, "Engineering") & "/"
+            End With
+            ApplicationSettings.Instance.Filename = Path.Combine(Folder, "ApplicationSettings.xml")
+            ApplicationSettings.Instance.BasicSettings = New BasicSettings()
+        End Sub
+
+        Public Function Rows(ByVal database As String, ByVal query As String) As List(Of String)
+            Return Server.Rows(database, query)
+        End Function
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+            Server.Dispose()
+        End Sub
+    End Class
+End Namespace
