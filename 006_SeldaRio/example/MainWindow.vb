@@ -57,7 +57,7 @@ Public Class MainWindow
     End Function
 
     Private Sub MenuLogMessages_Click(sender As Object, e As EventArgs) Handles MenuLogMessages.Click
-        For Each type As MessageLogViewEvent.EnumEventType In [Enum].GetValues(GetType(MessageLogViewEvent.EnumEventType))
+        For Each type As MessageLogViewEvent.EnumEventType In [Enum].GetValues(GetType(MessageLogViewEvent.EnumEventType)).Cast(Of MessageLogViewEvent.EnumEventType).Distinct()
             LogView.LogMessage("A made-up " & type.ToString().ToLower() & " message", type)
         Next
     End Sub

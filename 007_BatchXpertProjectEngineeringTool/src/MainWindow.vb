@@ -36,6 +36,7 @@ Public Class MainWindow
         AddTool("Database", New EngineeringTools.Database.DatabaseLimits)
         AddTool("Database", New EngineeringTools.Database.DatabaseStatistics)
         AddTool("Database", New EngineeringTools.Database.DatabaseOperations)
+        AddTool("Database", New EngineeringTools.Database.DatabaseLocalization)
         AddTool("Additional tools", New AdditionalTools)
         AddTool("Settings", SettingsTool)
         ToolTree.ExpandAll()

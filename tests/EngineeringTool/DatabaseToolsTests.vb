@@ -1,5 +1,6 @@
 Imports BatchXpert_Project_Engineering_Tool
 Imports BatchXpert_Project_Engineering_Tool.EngineeringTools.Database
+Imports OfficeOpenXml
 
 Namespace EngineeringTool
     Public Class DatabaseToolsTests
@@ -115,6 +116,68 @@ Namespace EngineeringTool
             Assert.Equal({"1000000|99999|1", "1000001|99999|1"}, Databases.Rows("BDE", "SELECT PRID, CHARGE, PROG_NO FROM BDE_CHARGE ORDER BY PRID"))
             Assert.Equal({"6"}, Databases.Rows("BDE", "SELECT COUNT(DISTINCT TELEGR_NO) FROM BDE_VAL"))
             Assert.Equal({"1|0|300", "2|0|64", "2|1|2"}, Databases.Rows("BDE", "SELECT TELEGR_NO, PARAM_INDEX, SETPOINT FROM BDE_VAL_PARAM WHERE TELEGR_NO < 4 ORDER BY TELEGR_NO, PARAM_INDEX"))
+        End Sub
+
+        Private Function ShowLocalization(ByVal file As String, ByVal logged As List(Of String), ByVal ParamArray categories As String()) As DatabaseLocalization
+            Dim tool = Show(New DatabaseLocalization)
+            AddHandler tool.LogEvent, Sub(s, e) logged.Add(e.LogMessage.Message)
+            tool.FileNameSelection.FileName = New FileInfo(file)
+            For Each item As ListViewItem In tool.ListViewCategories.Items
+                item.Checked = categories.Contains(item.Text)
+            Next
+            Return tool
+        End Function
+
+        <Fact>
+        Public Sub LocalizationExportWritesTheTextsOfTheTickedCategories()
+            Dim file As String = Path.Combine(Databases.Folder, "Localization.xlsx")
+            ShowLocalization(file, New List(Of String), "Areas", "Phases").ButtonExportSelected.PerformClick()
+            Using book As New ExcelPackage(New FileInfo(file))
+                Dim areas = book.Workbook.Worksheets("Areas")
+                Assert.Equal({"ID", "Area", "Class", "Phase", "Text_0", "Text_1", "Text_2"}, Enumerable.Range(1, 7).Select(Function(c) CStr(areas.Cells(1, c).Value)))
+                Assert.Equal({"1", "Sudhaus", "Brewhouse", "Brasserie"}, {1, 5, 6, 7}.Select(Function(c) Convert.ToString(areas.Cells(2, c).Value)))
+                Dim phases = book.Workbook.Worksheets("Phases")
+                Assert.Equal(5, phases.Dimension.End.Row)
+                Assert.Equal({"2", "Brewhouse", "Mash", "Heizen"}, {1, 2, 3, 5}.Select(Function(c) Convert.ToString(phases.Cells(3, c).Value)))
+                Assert.Equal(1, book.Workbook.Worksheets("Classes").Dimension.End.Row)
+            End Using
+        End Sub
+
+        <Fact>
+        Public Sub LocalizationImportChangesExactlyTheEditedTextsAfterABackup()
+            Dim file As String = Path.Combine(Databases.Folder, "Localization.xlsx")
+            ShowLocalization(file, New List(Of String), "Areas", "Phases").ButtonExportSelected.PerformClick()
+            Using book As New ExcelPackage(New FileInfo(file))
+                book.Workbook.Worksheets("Areas").Cells(3, 6).Value = "Cold cellar"
+                book.Workbook.Worksheets("Phases").Cells(2, 5).Value = "Befuellen"
+                Dim enums = book.Workbook.Worksheets("Enumerations")
+                enums.Cells(2, 1).Value = 2
+                enums.Cells(2, 5).Value = "Eilig"
+                book.Save()
+            End Using
+            Dim before = Databases.Rows("BatchConfig", "SELECT NO, TEXT_0, TEXT_1, TEXT_2 FROM BC_AREAS UNION ALL SELECT ID, TEXT_0, TEXT_1, TEXT_2 FROM BC_PHASES")
+            Dim logged As New List(Of String)
+            ShowLocalization(file, logged, "Areas", "Phases", "Enumerations").ButtonImportSelected.PerformClick()
+            Dim after = Databases.Rows("BatchConfig", "SELECT NO, TEXT_0, TEXT_1, TEXT_2 FROM BC_AREAS UNION ALL SELECT ID, TEXT_0, TEXT_1, TEXT_2 FROM BC_PHASES")
+            Assert.Equal({"2|Keller|Cellar|Cave", "1|Fuellen||"}, before.Except(after))
+            Assert.Equal({"2|Keller|Cold cellar|Cave", "1|Befuellen||"}, after.Except(before))
+            Assert.Equal({"1|Langsam", "2|Eilig"}, Databases.Rows("BatchConfig", "SELECT VALUE, TEXT_0 FROM BC_ENUMS ORDER BY VALUE"))
+            Assert.Single(Directory.GetFiles(Path.Combine(Databases.Folder, "Backup"), "BatchConfig *.bak"))
+            Assert.Contains("1 Texts of type Enumerations where exported to the server", logged)
+        End Sub
+
+        <Fact>
+        Public Sub LocalizationImportReportsAMissingSheet()
+            Dim file As String = Path.Combine(Databases.Folder, "Localization.xlsx")
+            ShowLocalization(file, New List(Of String), "Areas").ButtonExportSelected.PerformClick()
+            Using book As New ExcelPackage(New FileInfo(file))
+                book.Workbook.Worksheets.Delete("Phases")
+                book.Save()
+            End Using
+            Dim logged As New List(Of String)
+            ShowLocalization(file, logged, "Areas", "Phases").ButtonImportSelected.PerformClick()
+            Assert.Contains(logged, Function(m) m.Contains("does not contain an Worksheet for module type 'Phases'"))
+            Assert.Equal({"Sudhaus", "Keller"}, Databases.Rows("BatchConfig", "SELECT TEXT_0 FROM BC_AREAS ORDER BY NO"))
         End Sub
     End Class
 End Namespace

@@ -72,7 +72,7 @@ Public Class LocalizationListImporter
         If Not FileIO.FileSystem.DirectoryExists(FileIO.FileSystem.GetParentPath(backupFileName)) Then FileIO.FileSystem.CreateDirectory(FileIO.FileSystem.GetParentPath(backupFileName))
         ' The backup is taken before any UPDATE. An exception here ends the task before any text
         ' is written.
-        SeldaRio.SQL.SQLTools.BackupDatabaseToFile(Settings.BatchConfigConnection.ConnectionString, backupFileName)
+        SeldaRio.SQL.SQLTools.BackupDatabaseToFile(Settings.BatchConfigConnectionString, backupFileName)
 
         LogInfo("Created Backup at: " & backupFileName)
         Progress += 1
@@ -123,6 +123,7 @@ Public Class LocalizationListImporter
                     ElseIf Catgory = LocalizationList.LocalizationCategories.Classes Then
                         UploadTextsWithPKasNO(Row, Catgory, Settings.BatchConfigConnection)
                     ElseIf Catgory = LocalizationList.LocalizationCategories.Enumerations Then
+                        UploadTextsWithPKasID(Row, Catgory, Settings.BatchConfigConnection)
                     ElseIf Catgory = LocalizationList.LocalizationCategories.Parameters Then
                         UploadTextsWithPKasID(Row, Catgory, Settings.BatchConfigConnection)
                     ElseIf Catgory = LocalizationList.LocalizationCategories.Phases Then
@@ -244,6 +245,8 @@ Public Class LocalizationListImporter
                 Return "BC_PHASES"
             Case LocalizationList.LocalizationCategories.Properties
                 Return "BC_PROPERTIES"
+            Case LocalizationList.LocalizationCategories.Enumerations
+                Return "BC_ENUMS"
             Case Else
                 Return ""
         End Select

@@ -36,7 +36,7 @@ Namespace EngineeringTools.Database
         Public Property TaglistFileName As String
 
         ''' <summary>
-        ''' The categories to export. On execute the list is filled with all categories.
+        ''' The categories to export; the others keep their sheets as they are.
         ''' </summary>
         Public ReadOnly Property CategoriesToExport As New List(Of LocalizationList.LocalizationCategories)
 
@@ -87,13 +87,6 @@ Namespace EngineeringTools.Database
                 LogInfo("Localization already existing, opening existing Localization List for export")
                 xlPackage = New ExcelPackage(xlFileInfo)
             End If
-
-            ' Refilled with every category on each run, so anything a caller added beforehand has
-            ' no effect.
-            CategoriesToExport.Clear()
-            For Each v As LocalizationList.LocalizationCategories In System.Enum.GetValues(GetType(LocalizationList.LocalizationCategories))
-                CategoriesToExport.Add(v)
-            Next
 
             'Exportsequence
             ProgressTotal = 7
