@@ -85,18 +85,19 @@ Public Module Programs
     End Sub
 
     ''' <summary>
-    ''' From now on closes every message box as soon as it shows (with the answer, if one is given)
-    ''' and adds its text to the list.
+    ''' From now on closes every message box as soon as it shows (with the answer to its text, if
+    ''' answer is given) and adds its text to the list.
     ''' Returns the timer that does it, to be stopped by the test.
     ''' </summary>
-    Public Function CloseMessageBoxes(ByVal texts As List(Of String), Optional ByVal answer As DialogResult = DialogResult.None) As Timer
+    Public Function CloseMessageBoxes(ByVal texts As List(Of String), Optional ByVal answer As Func(Of String, DialogResult) = Nothing) As Timer
         Dim timer As New Timer With {.Interval = 100}
         AddHandler timer.Tick, Sub()
                                    For Each box In Application.OpenForms.Cast(Of Form)().Where(Function(f) f.GetType().Name = "MessageBoxForm" AndAlso f.Visible).ToList()
+                                       Dim text As String = CStr(box.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(box))
                                        SyncLock texts
-                                           texts.Add(CStr(box.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(box)))
+                                           texts.Add(text)
                                        End SyncLock
-                                       If answer = DialogResult.None Then box.Close() Else box.DialogResult = answer
+                                       If answer Is Nothing Then box.Close() Else box.DialogResult = answer(text)
                                    Next
                                End Sub
         timer.Start()

@@ -13,6 +13,15 @@ Public MustInherit Class EngineeringToolTaskBase
     Public Event LogEvent As EventHandler(Of EngineeringToolLogEventArgs)
 
     Public Property OutputPath As String
+
+    Private _BatchConfig As SeldaRio.BatchXpert.DataBase.BatchConfig
+    ''' <summary>The BatchConfig database of the settings, made on first use.</summary>
+    Protected ReadOnly Property BatchConfig As SeldaRio.BatchXpert.DataBase.BatchConfig
+        Get
+            If _BatchConfig Is Nothing Then _BatchConfig = New SeldaRio.BatchXpert.DataBase.BatchConfig(ApplicationSettings.Instance.BasicSettings.BatchConfigConnectionString)
+            Return _BatchConfig
+        End Get
+    End Property
     Public Property ProgressTotal As Integer = 100
 
     Private _Progress As Integer

@@ -4,30 +4,7 @@ Imports OfficeOpenXml
 
 Namespace EngineeringTool
     Public Class DatabaseToolsTests
-        Implements IDisposable
-
-        Private ReadOnly Databases As New BatchXpertDatabases()
-        Private ReadOnly Host As New Form With {.Width = 1000, .Height = 700}
-        Private ReadOnly Messages As New List(Of String)
-        Private ReadOnly Boxes As Timer
-
-        Public Sub New()
-            Boxes = Programs.CloseMessageBoxes(Messages, DialogResult.Yes)
-        End Sub
-
-        Public Sub Dispose() Implements IDisposable.Dispose
-            Boxes.Stop()
-            Host.Dispose()
-            Databases.Dispose()
-        End Sub
-
-        Private Function Show(Of T As EngineeringControlBase)(ByVal tool As T) As T
-            tool.Dock = DockStyle.Fill
-            Host.Controls.Add(tool)
-            Host.Show()
-            Application.DoEvents()
-            Return tool
-        End Function
+        Inherits EngineeringToolTestBase
 
         <Fact>
         Public Sub LimitsAreEditedWithinTheirRangeAndSaved()
@@ -60,7 +37,7 @@ Namespace EngineeringTool
             Assert.Equal("7", count(tool.ListViewControlModules, "Brewhouse", "Total IO (Act, DIn, AIn, PID)"))
             Assert.Equal("1", count(tool.ListViewControlModules, "Cellar", "Counters"))
             Assert.Equal("4", count(tool.ListViewControlModules, "All", "Actuators"))
-            Assert.Equal("3", count(tool.ListViewProcessModuels, "Brewhouse", "Parameters"))
+            Assert.Equal("3", count(tool.ListViewProcessModuels, "Sudhaus", "Parameters"))
             Assert.Equal("4", count(tool.ListViewProcessModuels, "Total", "Phases"))
             Assert.Equal("2", count(tool.ListViewProcessModuels, "Total", "Areas"))
         End Sub
@@ -69,8 +46,6 @@ Namespace EngineeringTool
         Public Sub DeletesRemoveExactlyTheirRowsAfterABackup()
             Dim tool = Show(New DatabaseOperations)
             Dim backups As String = Path.Combine(Databases.Folder, "Backup")
-            Dim logged As New List(Of String)
-            AddHandler tool.LogEvent, Sub(s, e) logged.Add(e.LogMessage.Message)
             tool.ButtonDeleteCM.PerformClick()
             Assert.Contains("no PLC Selected", Messages)
             tool.PlcComboBoxCM.SelectedIndex = 1
@@ -85,7 +60,7 @@ Namespace EngineeringTool
             tool.ButtonDeleteAllBatches.PerformClick()
             Assert.Empty(Databases.Rows("BDE", "SELECT PRID FROM BDE_CHARGE"))
             Assert.Single(Directory.GetFiles(backups, "BDE *.bak"))
-            Assert.Equal({"All modules deleted", "All modules deleted", "All Batches deleted"}, logged.Where(Function(m) m.Contains("deleted")))
+            Assert.Equal({"All modules deleted", "All modules deleted", "All Batches deleted"}, Logged.Where(Function(m) m.Contains("deleted")))
         End Sub
 
         <Fact>
@@ -118,9 +93,8 @@ Namespace EngineeringTool
             Assert.Equal({"1|0|300", "2|0|64", "2|1|2"}, Databases.Rows("BDE", "SELECT TELEGR_NO, PARAM_INDEX, SETPOINT FROM BDE_VAL_PARAM WHERE TELEGR_NO < 4 ORDER BY TELEGR_NO, PARAM_INDEX"))
         End Sub
 
-        Private Function ShowLocalization(ByVal file As String, ByVal logged As List(Of String), ByVal ParamArray categories As String()) As DatabaseLocalization
+        Private Function ShowLocalization(ByVal file As String, ByVal ParamArray categories As String()) As DatabaseLocalization
             Dim tool = Show(New DatabaseLocalization)
-            AddHandler tool.LogEvent, Sub(s, e) logged.Add(e.LogMessage.Message)
             tool.FileNameSelection.FileName = New FileInfo(file)
             For Each item As ListViewItem In tool.ListViewCategories.Items
                 item.Checked = categories.Contains(item.Text)
@@ -131,14 +105,14 @@ Namespace EngineeringTool
         <Fact>
         Public Sub LocalizationExportWritesTheTextsOfTheTickedCategories()
             Dim file As String = Path.Combine(Databases.Folder, "Localization.xlsx")
-            ShowLocalization(file, New List(Of String), "Areas", "Phases").ButtonExportSelected.PerformClick()
+            ShowLocalization(file, "Areas", "Phases").ButtonExportSelected.PerformClick()
             Using book As New ExcelPackage(New FileInfo(file))
                 Dim areas = book.Workbook.Worksheets("Areas")
                 Assert.Equal({"ID", "Area", "Class", "Phase", "Text_0", "Text_1", "Text_2"}, Enumerable.Range(1, 7).Select(Function(c) CStr(areas.Cells(1, c).Value)))
                 Assert.Equal({"1", "Sudhaus", "Brewhouse", "Brasserie"}, {1, 5, 6, 7}.Select(Function(c) Convert.ToString(areas.Cells(2, c).Value)))
                 Dim phases = book.Workbook.Worksheets("Phases")
                 Assert.Equal(5, phases.Dimension.End.Row)
-                Assert.Equal({"2", "Brewhouse", "Mash", "Heizen"}, {1, 2, 3, 5}.Select(Function(c) Convert.ToString(phases.Cells(3, c).Value)))
+                Assert.Equal({"2", "Sudhaus", "Maische", "Heizen"}, {1, 2, 3, 5}.Select(Function(c) Convert.ToString(phases.Cells(3, c).Value)))
                 Assert.Equal(1, book.Workbook.Worksheets("Classes").Dimension.End.Row)
             End Using
         End Sub
@@ -146,7 +120,7 @@ Namespace EngineeringTool
         <Fact>
         Public Sub LocalizationImportChangesExactlyTheEditedTextsAfterABackup()
             Dim file As String = Path.Combine(Databases.Folder, "Localization.xlsx")
-            ShowLocalization(file, New List(Of String), "Areas", "Phases").ButtonExportSelected.PerformClick()
+            ShowLocalization(file, "Areas", "Phases").ButtonExportSelected.PerformClick()
             Using book As New ExcelPackage(New FileInfo(file))
                 book.Workbook.Worksheets("Areas").Cells(3, 6).Value = "Cold cellar"
                 book.Workbook.Worksheets("Phases").Cells(2, 5).Value = "Befuellen"
@@ -156,27 +130,25 @@ Namespace EngineeringTool
                 book.Save()
             End Using
             Dim before = Databases.Rows("BatchConfig", "SELECT NO, TEXT_0, TEXT_1, TEXT_2 FROM BC_AREAS UNION ALL SELECT ID, TEXT_0, TEXT_1, TEXT_2 FROM BC_PHASES")
-            Dim logged As New List(Of String)
-            ShowLocalization(file, logged, "Areas", "Phases", "Enumerations").ButtonImportSelected.PerformClick()
+            ShowLocalization(file, "Areas", "Phases", "Enumerations").ButtonImportSelected.PerformClick()
             Dim after = Databases.Rows("BatchConfig", "SELECT NO, TEXT_0, TEXT_1, TEXT_2 FROM BC_AREAS UNION ALL SELECT ID, TEXT_0, TEXT_1, TEXT_2 FROM BC_PHASES")
             Assert.Equal({"2|Keller|Cellar|Cave", "1|Fuellen||"}, before.Except(after))
             Assert.Equal({"2|Keller|Cold cellar|Cave", "1|Befuellen||"}, after.Except(before))
             Assert.Equal({"1|Langsam", "2|Eilig"}, Databases.Rows("BatchConfig", "SELECT VALUE, TEXT_0 FROM BC_ENUMS ORDER BY VALUE"))
             Assert.Single(Directory.GetFiles(Path.Combine(Databases.Folder, "Backup"), "BatchConfig *.bak"))
-            Assert.Contains("1 Texts of type Enumerations where exported to the server", logged)
+            Assert.Contains("1 Texts of type Enumerations where exported to the server", Logged)
         End Sub
 
         <Fact>
         Public Sub LocalizationImportReportsAMissingSheet()
             Dim file As String = Path.Combine(Databases.Folder, "Localization.xlsx")
-            ShowLocalization(file, New List(Of String), "Areas").ButtonExportSelected.PerformClick()
+            ShowLocalization(file, "Areas").ButtonExportSelected.PerformClick()
             Using book As New ExcelPackage(New FileInfo(file))
                 book.Workbook.Worksheets.Delete("Phases")
                 book.Save()
             End Using
-            Dim logged As New List(Of String)
-            ShowLocalization(file, logged, "Areas", "Phases").ButtonImportSelected.PerformClick()
-            Assert.Contains(logged, Function(m) m.Contains("does not contain an Worksheet for module type 'Phases'"))
+            ShowLocalization(file, "Areas", "Phases").ButtonImportSelected.PerformClick()
+            Assert.Contains(Logged, Function(m) m.Contains("does not contain an Worksheet for module type 'Phases'"))
             Assert.Equal({"Sudhaus", "Keller"}, Databases.Rows("BatchConfig", "SELECT TEXT_0 FROM BC_AREAS ORDER BY NO"))
         End Sub
     End Class

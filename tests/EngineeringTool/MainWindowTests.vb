@@ -5,17 +5,18 @@ Namespace EngineeringTool
     Public Class MainWindowTests
         Implements IDisposable
 
-        Private ReadOnly Folder As String = Programs.NewTempFolder()
+        Private ReadOnly Databases As New BatchXpertDatabases()
+        Private ReadOnly Folder As String = Databases.Folder
         Private ReadOnly Window As MainWindow
 
         Public Sub New()
-            ApplicationSettings.Instance.Filename = Path.Combine(Folder, "ApplicationSettings.xml")
             Window = New MainWindow()
             Window.Show()
         End Sub
 
         Public Sub Dispose() Implements IDisposable.Dispose
             Window.Dispose()
+            Databases.Dispose()
         End Sub
 
         ''' <summary>A tool whose task logs a line and then fails.</summary>

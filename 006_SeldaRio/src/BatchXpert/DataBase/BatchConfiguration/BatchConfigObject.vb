@@ -8,7 +8,12 @@ Public MustInherit Class BatchConfigObject
     Public ReadOnly Property BatchConfig As BatchConfig
     ''' <summary>The row of the object; its columns are the table's.</summary>
     Public ReadOnly Property Data As DataRow
-    Public ReadOnly Property Parent As BatchConfigObject
+    Public Overridable ReadOnly Property Parent As BatchConfigObject
+        Get
+            Return _Parent
+        End Get
+    End Property
+    Private _Parent As BatchConfigObject
 
     Public ReadOnly Property No As Integer
         Get
@@ -16,12 +21,18 @@ Public MustInherit Class BatchConfigObject
         End Get
     End Property
 
-    ''' <summary>The NAME of the row, or its CODE where the table has no NAME.</summary>
+    ''' <summary>The NAME of the row, else its first text (TEXT_0), else its CODE.</summary>
     Public ReadOnly Property Name As String
         Get
-            Return Convert.ToString(Data(If(Data.Table.Columns.Contains("NAME"), "NAME", "CODE")))
+            Return Convert.ToString(Data(If(Data.Table.Columns.Contains("NAME"), "NAME", If(Data.Table.Columns.Contains("TEXT_0"), "TEXT_0", "CODE"))))
         End Get
     End Property
+
+    ''' <summary>A text column of the row, "" when it is empty or the table has no such column.</summary>
+    Protected Function Text(ByVal column As String) As String
+        If Not Data.Table.Columns.Contains(column) OrElse Data.IsNull(column) Then Return ""
+        Return Convert.ToString(Data(column))
+    End Function
 
     Public Overrides Function ToString() As String
         Return Name
@@ -42,6 +53,12 @@ End Class
 
 Public Class PLC
     Inherits BatchConfigObject
+
+    Public Shared Function GetPLC(ByVal bc As BatchConfig, ByVal no As Integer) As PLC
+        Dim found = Read(Of PLC)(bc, Nothing, "BC_PLC", "NO = " & no)
+        If found.Count = 0 Then Throw New ArgumentException(String.Format("PLC {0} does not exist", no))
+        Return found(0)
+    End Function
 
     Private Function Modules(Of T As {ControlModules.DatabaseControlModuleBase, New})(ByVal table As String) As List(Of T)
         Return Read(Of T)(BatchConfig, Me, table, "BC_PLC_NO = " & No)
@@ -67,6 +84,18 @@ Public Class PLC
     End Function
     Public Function GetSwitches() As List(Of ControlModules.Switch)
         Return Modules(Of ControlModules.Switch)("BC_SWITCH")
+    End Function
+    Public Function GetValues() As List(Of ControlModules.Value)
+        Return Modules(Of ControlModules.Value)("BC_VALUES")
+    End Function
+    Public Function GetMaterialModules() As List(Of ControlModules.MM)
+        Return Modules(Of ControlModules.MM)("BC_MM")
+    End Function
+    Public Function GetPolygonTables() As List(Of ControlModules.PolygonTable)
+        Return Modules(Of ControlModules.PolygonTable)("BC_POLYGON")
+    End Function
+    Public Function GetFrequencyConverters() As List(Of ControlModules.FC)
+        Return Modules(Of ControlModules.FC)("BC_FC")
     End Function
     Public Function GetUnits() As List(Of Unit)
         Return Read(Of Unit)(BatchConfig, Me, "BC_UNITS", "BC_PLC_NO = " & No)
@@ -153,8 +182,23 @@ Public Class [Property]
     End Property
 End Class
 
+''' <summary>A unit of a PLC; Parent is its class, whose Parent is the area.</summary>
 Public Class Unit
     Inherits BatchConfigObject
+
+    Public Overrides ReadOnly Property Parent As BatchConfigObject
+        Get
+            Dim cls = Read(Of [Class])(BatchConfig, Nothing, "BC_CLASSES", "NO = " & CInt(Data("BC_CLASS_NO")))(0)
+            Dim area = Read(Of BatchArea)(BatchConfig, Nothing, "BC_AREAS", "NO = " & CInt(cls.Data("BC_AREA_NO")))(0)
+            Return Read(Of [Class])(BatchConfig, area, "BC_CLASSES", "NO = " & cls.No)(0)
+        End Get
+    End Property
+
+    Public ReadOnly Property Comment As String
+        Get
+            Return Text("COMMENT")
+        End Get
+    End Property
 
     Public ReadOnly Property Plc As PLC
         Get

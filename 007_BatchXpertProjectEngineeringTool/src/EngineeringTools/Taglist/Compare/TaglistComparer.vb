@@ -60,6 +60,18 @@ Public Class TaglistComparer
             DbList.Columns("Comment").ColumnName = "COMMENT"
         End If
 
+        If DbList.Columns.Contains("EngUnit") Then
+            DbList.Columns("EngUnit").ColumnName = "BC_ENG_UNIT_TEXT"
+        End If
+
+        ' The tag-list names the IO type, the database holds its number.
+        If DbList.Columns.Contains("IO Type") Then
+            DbList.Columns("IO Type").ColumnName = "IO_TYPE"
+            For Each dr As DataRow In DbList.Rows
+                If Convert.ToString(dr("IO_TYPE")) <> "" Then dr("IO_TYPE") = CInt([Enum].Parse(GetType(EnumControlModuleIOType), CStr(dr("IO_TYPE"))))
+            Next
+        End If
+
         ' Headers without a mapping above become upper case so they can match database column
         ' names.
         For Each col As DataColumn In DbList.Columns

@@ -210,11 +210,15 @@ Friend Class TaglistExporter
     ''' written only when their header exists on the sheet.
     ''' </summary>
     Private Sub ExportActuators(ByVal Worksheet As ExcelWorksheet)
+        If Worksheet Is Nothing Then
+            LogWarning("The Worksheet for Actuators is missing in the Taglist. Modules cannot be exported. Please add the 'Act' Table and try again or Unchecked the Actuators", "Export")
+            Exit Sub
+        End If
 
         Dim RowIndex As Integer = 1
 
         Dim pColumnMapping = BuildColumnHeaderMapping(Worksheet)
-        For Each ACT In PLC.GetPLC(BatchConfig, PLCNo).GetActuators
+        For Each ACT In BatchConfiguration.PLC.GetPLC(BatchConfig, PLCNo).GetActuators
 
             ' Row 1 holds the headers, so module No n is written to row n + 1 (No 3 goes to row
             ' 4). Rows follow module numbers, not loop order. Rows with no matching module keep
@@ -277,10 +281,14 @@ Friend Class TaglistExporter
     End Sub
 
     Private Sub ExportDigitalInputs(ByVal Worksheet As ExcelWorksheet)
+        If Worksheet Is Nothing Then
+            LogWarning("The Worksheet for Digital Inputs is missing in the Taglist. Modules cannot be exported. Please add the 'DIn' Table and try again or Unchecked the Digital Inputs", "Export")
+            Exit Sub
+        End If
         Dim RowIndex As Integer = 1
 
         Dim pColumnMapping = BuildColumnHeaderMapping(Worksheet)
-        For Each DIn In PLC.GetPLC(BatchConfig, PLCNo).GetDigitalInputs
+        For Each DIn In BatchConfiguration.PLC.GetPLC(BatchConfig, PLCNo).GetDigitalInputs
 
             RowIndex = DIn.No + 1
             Worksheet.Cells(RowIndex, pColumnMapping("no")).Value = DIn.No
@@ -316,10 +324,14 @@ Friend Class TaglistExporter
     End Sub
 
     Private Sub ExportRegulators(ByVal Worksheet As ExcelWorksheet)
+        If Worksheet Is Nothing Then
+            LogWarning("The Worksheet for Regulators is missing in the Taglist. Modules cannot be exported. Please add the 'PID' Table and try again or Unchecked the Regulators", "Export")
+            Exit Sub
+        End If
         Dim RowIndex As Integer = 1
 
         Dim pColumnMapping = BuildColumnHeaderMapping(Worksheet)
-        For Each Reg In PLC.GetPLC(BatchConfig, PLCNo).GetRegulators
+        For Each Reg In BatchConfiguration.PLC.GetPLC(BatchConfig, PLCNo).GetRegulators
 
             RowIndex = Reg.No + 1
             Worksheet.Cells(RowIndex, pColumnMapping("no")).Value = Reg.No
@@ -363,10 +375,14 @@ Friend Class TaglistExporter
     End Sub
 
     Private Sub ExportAnalogInputs(ByVal Worksheet As ExcelWorksheet)
+        If Worksheet Is Nothing Then
+            LogWarning("The Worksheet for Analog Inputs is missing in the Taglist. Modules cannot be exported. Please add the 'AIn' Table and try again or Unchecked the Analog Inputs", "Export")
+            Exit Sub
+        End If
         Dim RowIndex As Integer = 1
 
         Dim pColumnMapping = BuildColumnHeaderMapping(Worksheet)
-        For Each AIn In PLC.GetPLC(BatchConfig, PLCNo).GetAnalogInputs
+        For Each AIn In BatchConfiguration.PLC.GetPLC(BatchConfig, PLCNo).GetAnalogInputs
 
             RowIndex = AIn.No + 1
             Worksheet.Cells(RowIndex, pColumnMapping("no")).Value = AIn.No
@@ -407,10 +423,14 @@ Friend Class TaglistExporter
     End Sub
 
     Private Sub ExportCounter(ByVal Worksheet As ExcelWorksheet)
+        If Worksheet Is Nothing Then
+            LogWarning("The Worksheet for Counters is missing in the Taglist. Modules cannot be exported. Please add the 'Cnt' Table and try again or Unchecked the Counters", "Export")
+            Exit Sub
+        End If
         Dim RowIndex As Integer = 1
 
         Dim pColumnMapping = BuildColumnHeaderMapping(Worksheet)
-        For Each Cnt In PLC.GetPLC(BatchConfig, PLCNo).GetCounters
+        For Each Cnt In BatchConfiguration.PLC.GetPLC(BatchConfig, PLCNo).GetCounters
 
             RowIndex = Cnt.No + 1
             Worksheet.Cells(RowIndex, pColumnMapping("no")).Value = Cnt.No
@@ -431,10 +451,14 @@ Friend Class TaglistExporter
     End Sub
 
     Private Sub ExportMessages(ByVal Worksheet As ExcelWorksheet)
+        If Worksheet Is Nothing Then
+            LogWarning("The Worksheet for Messages is missing in the Taglist. Modules cannot be exported. Please add the 'Msg' Table and try again or Unchecked the Messages", "Export")
+            Exit Sub
+        End If
         Dim RowIndex As Integer = 1
 
         Dim pColumnMapping = BuildColumnHeaderMapping(Worksheet)
-        For Each Msg In PLC.GetPLC(BatchConfig, PLCNo).GetMessages
+        For Each Msg In BatchConfiguration.PLC.GetPLC(BatchConfig, PLCNo).GetMessages
 
             RowIndex = Msg.No + 1
             Worksheet.Cells(RowIndex, pColumnMapping("no")).Value = Msg.No
@@ -454,10 +478,14 @@ Friend Class TaglistExporter
     End Sub
 
     Private Sub ExportSwitches(ByVal Worksheet As ExcelWorksheet)
+        If Worksheet Is Nothing Then
+            LogWarning("The Worksheet for Switches is missing in the Taglist. Modules cannot be exported. Please add the 'Switch' Table and try again or Unchecked the Switches", "Export")
+            Exit Sub
+        End If
         Dim RowIndex As Integer = 1
 
         Dim pColumnMapping = BuildColumnHeaderMapping(Worksheet)
-        For Each Swit In PLC.GetPLC(BatchConfig, PLCNo).GetSwitches
+        For Each Swit In BatchConfiguration.PLC.GetPLC(BatchConfig, PLCNo).GetSwitches
 
             RowIndex = Swit.No + 1
             Worksheet.Cells(RowIndex, pColumnMapping("no")).Value = Swit.No
@@ -477,10 +505,14 @@ Friend Class TaglistExporter
     End Sub
 
     Private Sub ExportValueX(ByVal Worksheet As ExcelWorksheet)
+        If Worksheet Is Nothing Then
+            LogWarning("The Worksheet for Values is missing in the Taglist. Modules cannot be exported. Please add the 'ValX' Table and try again or Unchecked the Values", "Export")
+            Exit Sub
+        End If
         Dim RowIndex As Integer = 1
 
         Dim pColumnMapping = BuildColumnHeaderMapping(Worksheet)
-        For Each ValX In PLC.GetPLC(BatchConfig, PLCNo).GetValues
+        For Each ValX In BatchConfiguration.PLC.GetPLC(BatchConfig, PLCNo).GetValues
 
             RowIndex = ValX.No + 1
             Worksheet.Cells(RowIndex, pColumnMapping("no")).Value = ValX.No
@@ -512,7 +544,7 @@ Friend Class TaglistExporter
 
 
         Dim pColumnMapping = BuildColumnHeaderMapping(Worksheet)
-        For Each MM In PLC.GetPLC(BatchConfig, PLCNo).GetMaterialModules
+        For Each MM In BatchConfiguration.PLC.GetPLC(BatchConfig, PLCNo).GetMaterialModules
 
             RowIndex = MM.No + 1
             Worksheet.Cells(RowIndex, pColumnMapping("no")).Value = MM.No
@@ -543,7 +575,7 @@ Friend Class TaglistExporter
         Dim RowIndex As Integer = 1
 
         Dim pColumnMapping = BuildColumnHeaderMapping(Worksheet)
-        For Each Poly In PLC.GetPLC(BatchConfig, PLCNo).GetPolygonTables
+        For Each Poly In BatchConfiguration.PLC.GetPLC(BatchConfig, PLCNo).GetPolygonTables
 
             RowIndex = Poly.No + 1
             Worksheet.Cells(RowIndex, pColumnMapping("no")).Value = Poly.No
@@ -573,7 +605,7 @@ Friend Class TaglistExporter
         Dim RowIndex As Integer = 1
 
         Dim pColumnMapping = BuildColumnHeaderMapping(Worksheet)
-        For Each FC In PLC.GetPLC(BatchConfig, PLCNo).GetFrequencyConverters
+        For Each FC In BatchConfiguration.PLC.GetPLC(BatchConfig, PLCNo).GetFrequencyConverters
 
             RowIndex = FC.No + 1
             Worksheet.Cells(RowIndex, pColumnMapping("no")).Value = FC.No
@@ -622,7 +654,7 @@ Friend Class TaglistExporter
         Dim pColumnMapping = BuildColumnHeaderMapping(Worksheet)
         ' Unit rows have no code column. They are keyed only by No, and a missing "no" or text
         ' column throws just as on the other sheets.
-        For Each U In PLC.GetPLC(BatchConfig, PLCNo).GetUnits
+        For Each U In BatchConfiguration.PLC.GetPLC(BatchConfig, PLCNo).GetUnits
 
             RowIndex = U.No + 1
             Worksheet.Cells(RowIndex, pColumnMapping("no")).Value = U.No

@@ -31,7 +31,7 @@ Partial Class ImportTaglist
         Me.SettingsButton = New System.Windows.Forms.Button()
         Me.ArrowShape2 = New SeldaRio.Forms.ArrowShape()
         Me.GroupBox3 = New System.Windows.Forms.GroupBox()
-        Me.ControlModuleImportSelection = New BatchXpert_Project_Engineering_Tool.EngineeringTools.Taglist.Import.ControlModuleList()
+        Me.ControlModuleImportSelection = New BatchXpert_Project_Engineering_Tool.ControlModuleList()
         Me.PlcComboBox = New SeldaRio.BatchXpert.Forms.Controls.PlcComboBox()
         Me.ArrowShape1 = New SeldaRio.Forms.ArrowShape()
         Me.GroupBox2 = New System.Windows.Forms.GroupBox()

@@ -647,8 +647,8 @@ Namespace EngineeringTools.Taglist.Import
             ' Checked after the texts are distributed, so a filled-in copy is measured too. With a
             ' maximum of 40, a 55-character text is cut to its first 40 characters.
             If DataRow("Text_0").ToString.Length > TaglistSettings.MaximumDescriptionLength Or DataRow("Text_1").ToString.Length > TaglistSettings.MaximumDescriptionLength Or DataRow("Text_2").ToString.Length > TaglistSettings.MaximumDescriptionLength Then
-                ' This same flag also controls truncation of CODE below. When it is off, only a
-                ' warning is logged and the full-length value is uploaded.
+                ' When the flag is off, only a warning is logged and the full-length value is
+                ' uploaded.
                 If TaglistSettings.AutomaticTruncateLongDescriptions Then
                     LogWarning(String.Format("The module '{0}' has an descriptive Text that is too long and will be truncated automatically to {1}", DataRow("CODE"), TaglistSettings.MaximumDescriptionLength))
 
@@ -660,7 +660,7 @@ Namespace EngineeringTools.Taglist.Import
                 End If
             End If
             If DataRow("CODE").ToString.Length > TaglistSettings.MaximumSymbolLength Then
-                If TaglistSettings.AutomaticTruncateLongDescriptions Then
+                If TaglistSettings.AutomaticTruncateLongSymbols Then
                     ' The warning shows the code before it is cut.
                     LogWarning(String.Format("The module '{0}' has an Symbol (CODE) that is too long and will be truncated automatically to {1}", DataRow("CODE"), TaglistSettings.MaximumSymbolLength))
                     DataRow("CODE") = DataRow("CODE").ToString.Substring(0, Math.Min(DataRow("CODE").ToString.Length, TaglistSettings.MaximumSymbolLength))
