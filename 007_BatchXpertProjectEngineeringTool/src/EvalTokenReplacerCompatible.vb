@@ -40,4 +40,11 @@ Public Class EvalTokenReplacerCompatible
         Return Eval.ReplaceToken(text, objects.ToArray)
     End Function
 
+    ''' <summary>
+    ''' The exposed object first, then the extension object with the names it adds.
+    ''' </summary>
+    Public Function ReplaceToken(text As String, exposedObject As Object, extensionObject As Object) As String
+        Return ReplaceToken(text, New Object() {exposedObject, extensionObject})
+    End Function
+
 End Class

@@ -21,16 +21,17 @@ Public MustInherit Class BatchConfigObject
         End Get
     End Property
 
-    ''' <summary>The NAME of the row, else its first text (TEXT_0), else its CODE.</summary>
+    ''' <summary>The NAME of the row, else its first text (TEXT_0) when it has one, else its CODE.</summary>
     Public ReadOnly Property Name As String
         Get
-            Return Convert.ToString(Data(If(Data.Table.Columns.Contains("NAME"), "NAME", If(Data.Table.Columns.Contains("TEXT_0"), "TEXT_0", "CODE"))))
+            If Data.Table.Columns.Contains("NAME") Then Return Convert.ToString(Data("NAME"))
+            Return If(Text("TEXT_0"), Text("CODE"))
         End Get
     End Property
 
-    ''' <summary>A text column of the row, "" when it is empty or the table has no such column.</summary>
+    ''' <summary>A text column of the row, Nothing when it is NULL or the table has no such column.</summary>
     Protected Function Text(ByVal column As String) As String
-        If Not Data.Table.Columns.Contains(column) OrElse Data.IsNull(column) Then Return ""
+        If Not Data.Table.Columns.Contains(column) OrElse Data.IsNull(column) Then Return Nothing
         Return Convert.ToString(Data(column))
     End Function
 
@@ -199,6 +200,10 @@ Public Class Unit
             Return Text("COMMENT")
         End Get
     End Property
+
+    Public Shared Function GetUnit(ByVal bc As BatchConfig, ByVal unitNo As Integer, ByVal plcNo As Integer) As Unit
+        Return Read(Of Unit)(bc, Nothing, "BC_UNITS", String.Format("NO = {0} AND BC_PLC_NO = {1}", unitNo, plcNo)).Single
+    End Function
 
     Public ReadOnly Property Plc As PLC
         Get

@@ -176,7 +176,7 @@ Partial Class SimaticTIA1200
     End Sub
 
     Friend WithEvents GroupBox1 As System.Windows.Forms.GroupBox
-    Friend WithEvents ControlModuleList As BatchXpert_Project_Engineering_Tool.EngineeringTools.PLC.SimaticTIA1200.ControlModuleList
+    Friend WithEvents ControlModuleList As BatchXpert_Project_Engineering_Tool.ControlModuleList
     Friend WithEvents PlcComboBox As SeldaRio.BatchXpert.Forms.Controls.PlcComboBox
     Friend WithEvents GroupBox3 As System.Windows.Forms.GroupBox
     Friend WithEvents SettingsButton As System.Windows.Forms.Button

@@ -181,6 +181,9 @@ Public Class SimaticTIASymbolicGenerator
                     LogWarning($"Invalid IO Address for Digtial Input {dataRow("NO").ToString}")
                     Continue For
                 End Try
+            Else
+                ' A NULL address gives no tag, like an empty one.
+                Continue For
             End If
 
             ApendRow(table, {dataRow("CODE"),
@@ -220,6 +223,9 @@ Public Class SimaticTIASymbolicGenerator
                     LogWarning($"Invalid IO Address for Analog Input {dataRow("NO").ToString}")
                     Continue For
                 End Try
+            Else
+                ' A NULL address gives no tag, like an empty one.
+                Continue For
             End If
 
             ApendRow(table, {dataRow("CODE"),
@@ -256,6 +262,9 @@ Public Class SimaticTIASymbolicGenerator
                     LogWarning($"Invalid IO Address for Regulator {dataRow("NO").ToString}")
                     Continue For
                 End Try
+            Else
+                ' A NULL address gives no tag, like an empty one.
+                Continue For
             End If
 
             ApendRow(table, {dataRow("CODE"),

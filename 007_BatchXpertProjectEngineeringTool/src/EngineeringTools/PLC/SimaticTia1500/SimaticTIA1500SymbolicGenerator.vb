@@ -190,6 +190,9 @@ Namespace EngineeringTools.PLC.SimaticTia1500
                         LogWarning("Invalid IO Address for Digital Input " & Act.Item("NO").ToString)
                         Continue For
                     End Try
+                Else
+                    ' A NULL address gives no symbol, like an empty one.
+                    Continue For
                 End If
                 table.Rows.Add($"{Act.Item("CODE"),-24}", $"{"E",-3}{StationIndex,6}.{CompIndex,-2}", $"{"BOOL",-10}", $"{Act.Item("TEXT_0"),-80}")
             Next
@@ -217,6 +220,9 @@ Namespace EngineeringTools.PLC.SimaticTia1500
                         LogWarning("Invalid IO Address for Analog Input " & Act.Item("NO").ToString)
                         Continue For
                     End Try
+                Else
+                    ' A NULL address gives no symbol, like an empty one.
+                    Continue For
                 End If
                 ' A blank and two spaces replace ".bit", so the operand stays 12 characters wide
                 ' like bit operands.
@@ -245,6 +251,9 @@ Namespace EngineeringTools.PLC.SimaticTia1500
                         LogWarning("Invalid IO Address for Regulator " & Act.Item("NO").ToString)
                         Continue For
                     End Try
+                Else
+                    ' A NULL address gives no symbol, like an empty one.
+                    Continue For
                 End If
                 ' Regulators map to an output word (AW), while analog inputs use an input word
                 ' (EW).
@@ -275,6 +284,9 @@ Namespace EngineeringTools.PLC.SimaticTia1500
                         LogWarning("Invalid Output Address for Frequency Converter " & Act.Item("NO").ToString)
                         Continue For
                     End Try
+                Else
+                    ' A NULL address gives no symbol, like an empty one.
+                    Continue For
                 End If
 
                 ' Each converter gives two symbols on the same address: "_S" as a peripheral input

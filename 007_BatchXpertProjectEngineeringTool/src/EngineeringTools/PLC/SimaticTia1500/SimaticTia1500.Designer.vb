@@ -36,7 +36,7 @@ Partial Class SimaticTia1500
         Me.Label1 = New System.Windows.Forms.Label()
         Me.ButtonOpenTemplateDir = New System.Windows.Forms.Button()
         Me.ButtonCopyDefTemplates = New System.Windows.Forms.Button()
-        Me.ControlModuleList = New BatchXpert_Project_Engineering_Tool.EngineeringTools.PLC.SimaticTia1500.ControlModuleList()
+        Me.ControlModuleList = New BatchXpert_Project_Engineering_Tool.ControlModuleList()
         Me.PlcComboBox = New SeldaRio.BatchXpert.Forms.Controls.PlcComboBox()
         Me.GroupBox3 = New System.Windows.Forms.GroupBox()
         Me.FileNameSelection = New SeldaRio.Forms.FileNameSelectionTextBox()

@@ -134,7 +134,7 @@ Public Class SimaticV5x : Inherits EngineeringControlBase
                 Throw New ArgumentException("no PLC selected")
             End If
 
-            Dim Generator As New TransIOGenerator
+            Dim Generator As New SimaticTia1500.TransIOGenerator
             Generator.PLCNo = Me.PlcComboBox.SelectedPLC.No
             Generator.OutputPath = Me.FileNameSelection.DirectoryName.FullName
 

@@ -253,6 +253,9 @@ Namespace EngineeringTools.PLC.SimaticV5
                         LogWarning("Invalid IO Address for Digital Input " & row("NO").ToString)
                         Continue For
                     End Try
+                Else
+                    ' A NULL address gives no symbol, like an empty one.
+                    Continue For
                 End If
 
                 ' The row is added outside the Try. It uses whatever Card and Pos hold at this
@@ -291,6 +294,9 @@ Namespace EngineeringTools.PLC.SimaticV5
                         LogWarning("Invalid IO Address for Analog Input " & row("NO").ToString)
                         Continue For
                     End Try
+                Else
+                    ' A NULL address gives no symbol, like an empty one.
+                    Continue For
                 End If
 
                 table.Rows.Add(New Object() {String.Format("{0,-24}", row("CODE")),
@@ -326,6 +332,9 @@ Namespace EngineeringTools.PLC.SimaticV5
                         LogWarning("Invalid IO Address for Regulator " & row("NO").ToString)
                         Continue For
                     End Try
+                Else
+                    ' A NULL address gives no symbol, like an empty one.
+                    Continue For
                 End If
 
                 table.Rows.Add(New Object() {String.Format("{0,-24}", row("CODE")),
@@ -399,6 +408,9 @@ Namespace EngineeringTools.PLC.SimaticV5
                         LogWarning("Invalid Output Address for Frequency Converter " & row("NO").ToString)
                         Continue For
                     End Try
+                Else
+                    ' A NULL address gives no symbol, like an empty one.
+                    Continue For
                 End If
 
                 table.Rows.Add(New Object() {String.Format("{0,-24}", row("CODE") & "_S"),

@@ -6,6 +6,25 @@ Namespace BatchXpert.DataBase.BatchConfiguration.ControlModules
 Public MustInherit Class DatabaseControlModuleBase
     Inherits BatchConfigObject
 
+    Private Shared ReadOnly Types As New Dictionary(Of String, EnumControlModules) From {
+        {"BC_ACT", EnumControlModules.Act}, {"BC_DIN", EnumControlModules.DIn}, {"BC_AIN", EnumControlModules.AIn}, {"BC_PID", EnumControlModules.PID},
+        {"BC_COUNTER", EnumControlModules.Counter}, {"BC_MSG", EnumControlModules.Msg}, {"BC_SWITCH", EnumControlModules.Switch}, {"BC_VALUES", EnumControlModules.ValX},
+        {"BC_POLYGON", EnumControlModules.Polygon}, {"BC_MM", EnumControlModules.MM}, {"BC_FC", EnumControlModules.FC}}
+
+    ''' <summary>The type of the module, from its table.</summary>
+    Public ReadOnly Property ModuleType As EnumControlModules
+        Get
+            Return Types(Data.Table.TableName)
+        End Get
+    End Property
+
+    ''' <summary>The description of the module in the first language (TEXT_0).</summary>
+    Public ReadOnly Property Description As String
+        Get
+            Return Text("TEXT_0")
+        End Get
+    End Property
+
     ''' <summary>The tag of the module (CODE).</summary>
     Public ReadOnly Property Symbol As String
         Get

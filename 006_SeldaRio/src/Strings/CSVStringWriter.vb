@@ -1,0 +1,28 @@
+Imports System.Text
+
+Namespace Strings
+''' <summary>
+''' Writes the rows of a table as delimited text, one line a row; a field that holds the
+''' delimiter, a quote or a line break is quoted (every field with QuoteAllFields), quotes doubled.
+''' </summary>
+Public Class CSVStringWriter
+
+    Public Property Delimiter As Char = ";"c
+    Public Property QuoteAllFields As Boolean
+    ''' <summary>Writes the column names as the first line.</summary>
+    Public Property WriteHeader As Boolean = True
+
+    Public Overloads Function ToString(ByVal table As DataTable) As String
+        Dim text As New StringBuilder
+        If WriteHeader Then AppendLine(text, table.Columns.Cast(Of DataColumn).Select(Function(c) c.ColumnName))
+        For Each row As DataRow In table.Rows
+            AppendLine(text, row.ItemArray.Select(Function(v) Convert.ToString(v, Globalization.CultureInfo.InvariantCulture)))
+        Next
+        Return text.ToString
+    End Function
+
+    Private Sub AppendLine(ByVal text As StringBuilder, ByVal fields As IEnumerable(Of String))
+        text.AppendLine(String.Join(Delimiter, fields.Select(Function(f) If(QuoteAllFields OrElse f.IndexOfAny({Delimiter, """"c, ControlChars.Cr, ControlChars.Lf}) >= 0, """" & f.Replace("""", """""") & """", f))))
+    End Sub
+End Class
+End Namespace
