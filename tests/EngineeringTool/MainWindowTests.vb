@@ -38,7 +38,7 @@ Namespace EngineeringTool
         <Fact>
         Public Sub OpensOnHomeAndShowsEachToolOfItsGroup()
             Assert.IsType(Of Home)(Window.ToolPanel.Controls(0))
-            Assert.Equal({"Home", "Project", "Taglist", "Database", "Additional tools", "Settings"}, Window.ToolTree.Nodes.Cast(Of TreeNode).Select(Function(n) n.Text))
+            Assert.Equal({"Home", "Project", "Taglist", "Database", "PLC", "HMI", "Additional tools", "Settings"}, Window.ToolTree.Nodes.Cast(Of TreeNode).Select(Function(n) n.Text))
             For Each node As TreeNode In Window.ToolTree.Nodes.Cast(Of TreeNode).SelectMany(Function(g) g.Nodes.Cast(Of TreeNode))
                 Window.ToolTree.SelectedNode = node
                 Assert.Same(node.Tag, Window.ToolPanel.Controls(0))

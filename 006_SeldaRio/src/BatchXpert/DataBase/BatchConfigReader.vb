@@ -20,8 +20,12 @@ Public Class BatchConfigReader
         Return BatchConfigObject.Read(Of BatchArea)(_bc, Nothing, "BC_AREAS", "")
     End Function
 
-    Public Function GetEnumerationValues(ByVal enumNo As Integer) As List(Of Enumeration)
-        Return BatchConfigObject.Read(Of Enumeration)(_bc, Nothing, "BC_ENUMS", "ENUM_NO = " & enumNo, "VALUE")
+    Public Function GetEnumerations() As List(Of Enumeration)
+        Return BatchConfigObject.Read(Of Enumeration)(_bc, Nothing, "BC_ENUMERATIONS", "")
+    End Function
+
+    Public Function GetEnumerationValues(ByVal enumNo As Integer) As List(Of EnumerationValue)
+        Return BatchConfigObject.Read(Of EnumerationValue)(_bc, Nothing, "BC_ENUMS", "ENUM_NO = " & enumNo, "VALUE")
     End Function
 End Class
 End Namespace

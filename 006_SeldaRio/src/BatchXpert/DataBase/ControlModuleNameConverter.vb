@@ -21,6 +21,11 @@ Public Class ControlModuleNameConverter
         End Select
         Throw New ArgumentException("No control module type: " & moduleType.ToString)
     End Function
+
+    ''' <summary>The name of a module in the HMI, e.g. PLC01_AIn0007 for analog input 7 of PLC 1.</summary>
+    Public Shared Function GetStandardModlueString(ByVal moduleType As EnumControlModules, ByVal moduleNo As Integer, ByVal plcNo As Integer) As String
+        Return String.Format("PLC{0:00}_{1}{2:0000}", plcNo, GetShortModuleNameOf(moduleType), moduleNo)
+    End Function
 End Class
 
 Public Class ControlModuleTableNameConverter

@@ -8,12 +8,12 @@ Public MustInherit Class BatchConfigObject
     Public ReadOnly Property BatchConfig As BatchConfig
     ''' <summary>The row of the object; its columns are the table's.</summary>
     Public ReadOnly Property Data As DataRow
-    Public Overridable ReadOnly Property Parent As BatchConfigObject
+    Public Overridable ReadOnly Property Parent As Object
         Get
             Return _Parent
         End Get
     End Property
-    Private _Parent As BatchConfigObject
+    Private _Parent As Object
 
     Public ReadOnly Property No As Integer
         Get
@@ -109,6 +109,10 @@ Public Class BatchArea
     Public Function GetClasses() As List(Of [Class])
         Return Read(Of [Class])(BatchConfig, Me, "BC_CLASSES", "BC_AREA_NO = " & No)
     End Function
+
+    Public Function GetRecipes() As List(Of Recipe)
+        Return New RecipeReader(BatchConfig).GetRecipes(Me)
+    End Function
 End Class
 
 Public Class [Class]
@@ -124,9 +128,13 @@ Public Class [Class]
 
     Public ReadOnly Property Units As List(Of Unit)
         Get
-            Return Read(Of Unit)(BatchConfig, Me, "BC_UNITS", "BC_CLASS_NO = " & No)
+            Return GetUnits()
         End Get
     End Property
+
+    Public Function GetUnits() As List(Of Unit)
+        Return Read(Of Unit)(BatchConfig, Me, "BC_UNITS", "BC_CLASS_NO = " & No)
+    End Function
 End Class
 
 ''' <summary>A phase of a class; NO counts within the class, ID is unique.</summary>
@@ -142,6 +150,12 @@ Public Class Phase
     Public Function GetParameters() As List(Of Parameter)
         Return Read(Of Parameter)(BatchConfig, Me, "BC_PARAMS", String.Format("BC_CLASS_NO = {0} AND BC_PHASE_NO = {1}", Data("BC_CLASS_NO"), No))
     End Function
+
+    Public ReadOnly Property Parameters As List(Of Parameter)
+        Get
+            Return GetParameters()
+        End Get
+    End Property
 End Class
 
 Public Class Parameter
@@ -171,10 +185,34 @@ Public Class Parameter
             Return CDbl(Data("MAX_VALUE"))
         End Get
     End Property
+
+    Public ReadOnly Property UnitOfMeasurement As String
+        Get
+            Return Text("BC_ENG_UNIT_TEXT")
+        End Get
+    End Property
+
+    Public ReadOnly Property Type As EnumParameterType
+        Get
+            Return If(Text("TYPE") = "", EnumParameterType.NONE, CType(CInt(Data("TYPE")), EnumParameterType))
+        End Get
+    End Property
+
+    Public ReadOnly Property VisuType As EnumParameterVisuType
+        Get
+            Return If(Text("VISU_TYPE") = "", EnumParameterVisuType.NONE, CType(CInt(Data("VISU_TYPE")), EnumParameterVisuType))
+        End Get
+    End Property
 End Class
 
 Public Class [Property]
     Inherits BatchConfigObject
+
+    Public ReadOnly Property UnitOfMeasurement As String
+        Get
+            Return Text("BC_ENG_UNIT_TEXT")
+        End Get
+    End Property
 
     Public ReadOnly Property ID As Integer
         Get
@@ -187,7 +225,7 @@ End Class
 Public Class Unit
     Inherits BatchConfigObject
 
-    Public Overrides ReadOnly Property Parent As BatchConfigObject
+    Public Overrides ReadOnly Property Parent As Object
         Get
             Dim cls = Read(Of [Class])(BatchConfig, Nothing, "BC_CLASSES", "NO = " & CInt(Data("BC_CLASS_NO")))(0)
             Dim area = Read(Of BatchArea)(BatchConfig, Nothing, "BC_AREAS", "NO = " & CInt(cls.Data("BC_AREA_NO")))(0)
@@ -201,6 +239,30 @@ Public Class Unit
         End Get
     End Property
 
+    Public ReadOnly Property Symbol As String
+        Get
+            Return Text("CODE")
+        End Get
+    End Property
+
+    ''' <summary>The modules of a type assigned to the unit (BC_UNIT_CM).</summary>
+    Private Function Modules(Of T As {ControlModules.DatabaseControlModuleBase, New})(ByVal table As String) As List(Of T)
+        Dim result As New List(Of T)
+        For Each link In BatchConfig.Rows("BC_UNIT_CM", String.Format("UNIT_PLC_NO = {0} AND UNIT_NO = {1} AND MOD_TYPE = '{2}'", Data("BC_PLC_NO"), No, table.Substring(3)), "MOD_PLC_NO, MOD_NO")
+            result.AddRange(Read(Of T)(BatchConfig, Nothing, table, String.Format("BC_PLC_NO = {0} AND NO = {1}", link("MOD_PLC_NO"), link("MOD_NO"))))
+        Next
+        Return result
+    End Function
+    Public Function GetAnalogInputs() As List(Of ControlModules.AIn)
+        Return Modules(Of ControlModules.AIn)("BC_AIN")
+    End Function
+    Public Function GetCounters() As List(Of ControlModules.Counter)
+        Return Modules(Of ControlModules.Counter)("BC_COUNTER")
+    End Function
+    Public Function GetFrequencyConverters() As List(Of ControlModules.FC)
+        Return Modules(Of ControlModules.FC)("BC_FC")
+    End Function
+
     Public Shared Function GetUnit(ByVal bc As BatchConfig, ByVal unitNo As Integer, ByVal plcNo As Integer) As Unit
         Return Read(Of Unit)(bc, Nothing, "BC_UNITS", String.Format("NO = {0} AND BC_PLC_NO = {1}", unitNo, plcNo)).Single
     End Function
@@ -212,8 +274,17 @@ Public Class Unit
     End Property
 End Class
 
-''' <summary>One value of an enumeration (BC_ENUMS), with its texts.</summary>
+''' <summary>An enumeration of parameter values (BC_ENUMERATIONS).</summary>
 Public Class Enumeration
+    Inherits BatchConfigObject
+
+    Public Function GetEnumerationValues() As List(Of EnumerationValue)
+        Return New BatchConfigReader(BatchConfig).GetEnumerationValues(No)
+    End Function
+End Class
+
+''' <summary>One value of an enumeration (BC_ENUMS), with its texts.</summary>
+Public Class EnumerationValue
     Inherits BatchConfigObject
 
     Public ReadOnly Property Value As Integer

@@ -92,5 +92,14 @@ Public Class RecipeReader
     Public Function GetRecipes(ByVal area As BatchArea) As List(Of Recipe)
         Return BatchConfigObject.Read(Of Recipe)(_bc, area, "BC_RECIPE_TEXT", "BC_AREA_NO = " & area.No)
     End Function
+
+    ''' <summary>The recipes that run the class (BC_RECIPES).</summary>
+    Public Function GetRecipesOfClass(ByVal [class] As [Class]) As List(Of Recipe)
+        Dim result As New List(Of Recipe)
+        For Each use In _bc.Rows("BC_RECIPES", "BC_CLASS_NO = " & [class].No, "BC_AREA_NO, RECIPE_NO")
+            result.AddRange(BatchConfigObject.Read(Of Recipe)(_bc, Nothing, "BC_RECIPE_TEXT", String.Format("NO = {0} AND BC_AREA_NO = {1}", use("RECIPE_NO"), use("BC_AREA_NO"))))
+        Next
+        Return result
+    End Function
 End Class
 End Namespace

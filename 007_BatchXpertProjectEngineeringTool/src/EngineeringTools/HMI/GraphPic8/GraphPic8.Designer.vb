@@ -31,7 +31,7 @@ Partial Class GraphPic8
         Me.TrendButtonGenerate = New System.Windows.Forms.Button()
         Me.ArrowShape3 = New SeldaRio.Forms.ArrowShape()
         Me.GroupBox6 = New System.Windows.Forms.GroupBox()
-        Me.TrendControlModuleList = New BatchXpert_Project_Engineering_Tool.EngineeringTools.HMI.GraphPic8.ControlModuleList()
+        Me.TrendControlModuleList = New BatchXpert_Project_Engineering_Tool.ControlModuleList()
         Me.TrendPlcComboBox = New SeldaRio.BatchXpert.Forms.Controls.PlcComboBox()
         Me.ArrowShape4 = New SeldaRio.Forms.ArrowShape()
         Me.GroupBox5 = New System.Windows.Forms.GroupBox()

@@ -70,7 +70,6 @@ Public Class GraphPic8
             .includePID = TrendControlModuleList.PIDChecked
             .includeCnt = TrendControlModuleList.CntChecked
             .includeFC = TrendControlModuleList.FCChecked
-            .OutputPath = WorkingDirectory
             'Start Work
             BeginWork(generator)
         End With
@@ -98,7 +97,7 @@ Public Class GraphPic8
 
             ' If there is no started or configured project, or no visualisation file, the
             ' existing-config box stays empty. Generation will then ask for confirmation.
-            Dim currentProject = Project.GetCurrentlyStartedOrConfiguredProject()
+            Dim currentProject = SeldaRio.BatchXpert.Environment.Project.GetCurrentlyStartedOrConfiguredProject()
             If currentProject Is Nothing Then Exit Try
             Dim visuProjectXml = currentProject.GetVisuProjectFile()
             If visuProjectXml Is Nothing Then Exit Try

@@ -166,7 +166,7 @@ Namespace EngineeringTools.HMI.GraphPic8
         ''' the long-term archive.
         ''' </summary>
         Public Sub GenerateAInConfigurations(config As DataSet, PlcNo As Integer)
-            Dim plcNode = PLC.GetPLC(BatchConfig, PlcNo)
+            Dim plcNode = BatchConfiguration.PLC.GetPLC(BatchConfig, PlcNo)
             Dim VarTable As DataTable = config.Tables(VariableConfigTableName)
 
             Try
@@ -234,7 +234,7 @@ Namespace EngineeringTools.HMI.GraphPic8
         ''' Writes a one-series view for each analog input variable found in the config.
         ''' </summary>
         Private Sub GenerateAInView(config As DataSet, PlcNo As Integer)
-            Dim plcNode = PLC.GetPLC(BatchConfig, PlcNo)
+            Dim plcNode = BatchConfiguration.PLC.GetPLC(BatchConfig, PlcNo)
             Dim VarTable As DataTable = config.Tables(VariableConfigTableName)
 
             Try
@@ -296,7 +296,7 @@ Namespace EngineeringTools.HMI.GraphPic8
         ''' </summary>
         Public Sub GeneratePIDConfigurations(config As DataSet, PlcNo As Integer)
 
-            Dim plcNode = PLC.GetPLC(BatchConfig, PlcNo)
+            Dim plcNode = BatchConfiguration.PLC.GetPLC(BatchConfig, PlcNo)
             Dim VarTable As DataTable = config.Tables(VariableConfigTableName)
 
             Try
@@ -380,7 +380,7 @@ Namespace EngineeringTools.HMI.GraphPic8
         ''' exist.
         ''' </summary>
         Private Sub GeneratePIDView(config As DataSet, PlcNo As Integer)
-            Dim plcNode = PLC.GetPLC(BatchConfig, PlcNo)
+            Dim plcNode = BatchConfiguration.PLC.GetPLC(BatchConfig, PlcNo)
             Dim VarTable As DataTable = config.Tables(VariableConfigTableName)
 
             Try
@@ -444,7 +444,7 @@ Namespace EngineeringTools.HMI.GraphPic8
         ''' in the long-term archive.
         ''' </summary>
         Public Sub GenerateCntConfigurations(config As DataSet, PlcNo As Integer)
-            Dim plcNode = PLC.GetPLC(BatchConfig, PlcNo)
+            Dim plcNode = BatchConfiguration.PLC.GetPLC(BatchConfig, PlcNo)
             Dim VarTable As DataTable = config.Tables(VariableConfigTableName)
 
             Try
@@ -492,7 +492,7 @@ Namespace EngineeringTools.HMI.GraphPic8
         ''' Writes a one-series view for each counter variable found in the config.
         ''' </summary>
         Private Sub GenerateCntView(config As DataSet, PlcNo As Integer)
-            Dim plcNode = PLC.GetPLC(BatchConfig, PlcNo)
+            Dim plcNode = BatchConfiguration.PLC.GetPLC(BatchConfig, PlcNo)
             Dim VarTable As DataTable = config.Tables(VariableConfigTableName)
 
             Try
@@ -540,7 +540,7 @@ Namespace EngineeringTools.HMI.GraphPic8
         ''' FreqConverters archive.
         ''' </summary>
         Public Sub GenerateFConvConfigurations(config As DataSet, PlcNo As Integer)
-            Dim plcNode = PLC.GetPLC(BatchConfig, PlcNo)
+            Dim plcNode = BatchConfiguration.PLC.GetPLC(BatchConfig, PlcNo)
             Dim VarTable As DataTable = config.Tables(VariableConfigTableName)
 
             Try
@@ -625,7 +625,7 @@ Namespace EngineeringTools.HMI.GraphPic8
         ''' variables both exist.
         ''' </summary>
         Private Sub GenerateFConvView(config As DataSet, PlcNo As Integer)
-            Dim plcNode = PLC.GetPLC(BatchConfig, PlcNo)
+            Dim plcNode = BatchConfiguration.PLC.GetPLC(BatchConfig, PlcNo)
             Dim VarTable As DataTable = config.Tables(VariableConfigTableName)
 
             Try
@@ -685,7 +685,7 @@ Namespace EngineeringTools.HMI.GraphPic8
         ''' variables itself.
         ''' </summary>
         Public Sub GenerateUnitViews(config As DataSet, PlcNo As Integer)
-            Dim plcNode = PLC.GetPLC(BatchConfig, PlcNo)
+            Dim plcNode = BatchConfiguration.PLC.GetPLC(BatchConfig, PlcNo)
             Dim VarTable As DataTable = config.Tables(VariableConfigTableName)
 
             Try

@@ -26,8 +26,8 @@ Partial Class Movicon
         Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(Movicon))
         Me.GroupBox1 = New System.Windows.Forms.GroupBox()
         Me.SplitContainer1 = New System.Windows.Forms.SplitContainer()
-        Me.ControlModuleList = New BatchXpert_Project_Engineering_Tool.EngineeringTools.HMI.Movicon.ControlModuleList()
-        Me.ProcessModuleList = New BatchXpert_Project_Engineering_Tool.EngineeringTools.HMI.Movicon.ProcessModuleList()
+        Me.ControlModuleList = New BatchXpert_Project_Engineering_Tool.ControlModuleList()
+        Me.ProcessModuleList = New BatchXpert_Project_Engineering_Tool.ProcessModuleList()
         Me.PlcComboBox = New SeldaRio.BatchXpert.Forms.Controls.PlcComboBox()
         Me.FolderBrowserDialog = New System.Windows.Forms.FolderBrowserDialog()
         Me.GroupBox4 = New System.Windows.Forms.GroupBox()
@@ -291,7 +291,7 @@ Partial Class Movicon
     Friend WithEvents ArrowShape1 As SeldaRio.Forms.ArrowShape
     Friend WithEvents AlarmMessageSettingsButton As System.Windows.Forms.Button
     Friend WithEvents ButtonGenerateCMTextList As System.Windows.Forms.Button
-    Friend WithEvents ControlModuleList As BatchXpert_Project_Engineering_Tool.EngineeringTools.HMI.Movicon.ControlModuleList
+    Friend WithEvents ControlModuleList As BatchXpert_Project_Engineering_Tool.ControlModuleList
     Friend WithEvents SplitContainer1 As SplitContainer
     Friend WithEvents ProcessModuleList As ProcessModuleList
     Friend WithEvents ButtonGeneratePMTextList As Button

@@ -217,7 +217,7 @@ Namespace EngineeringTools.HMI.Movicon
             Return Table
         End Function
 
-        Private Sub AddAlarmTextToStringTable(ByVal AlarmID As String, ByVal CM As DataBase.BatchConfiguration.ControlModules.DatabaseControlModuleBase, ByVal Table As DataTable)
+        Private Sub AddAlarmTextToStringTable(ByVal AlarmID As String, ByVal CM As SeldaRio.BatchXpert.DataBase.BatchConfiguration.ControlModules.DatabaseControlModuleBase, ByVal Table As DataTable)
 
             ' The replacement changes the module's Data in place, so the configuration object
             ' keeps the '_' after this task. For modules that add two text rows, the second call
@@ -651,18 +651,18 @@ Namespace EngineeringTools.HMI.Movicon
             LogInfo("Generating Actuators")
 
             ' All generators read the controller chosen by PlcNo at the time ExecuteTask runs.
-            Dim Actuators As List(Of DataBase.BatchConfiguration.ControlModules.Act) = DataBase.BatchConfiguration.PLC.GetPLC(BatchConfig, PlcNo).GetActuators()
+            Dim Actuators As List(Of SeldaRio.BatchXpert.DataBase.BatchConfiguration.ControlModules.Act) = SeldaRio.BatchXpert.DataBase.BatchConfiguration.PLC.GetPLC(BatchConfig, PlcNo).GetActuators()
 
             For Each ACT In Actuators
                 ' This ID is the key of the text row and the name of the variable row, so the two
                 ' files are linked only through it. Both rows must always get the same string.
-                ' Module 7 gives PLCx1_Act007_GAl, or PLCx1_Act0007_GAl with the four-digit
+                ' Module 7 of PLC 1 gives PLCx1_Act007_GAl, or PLCx1_Act0007_GAl with the four-digit
                 ' scheme. PadLeft never shortens, so module 1234 gets four digits under either
                 ' scheme.
-                Dim AlarmID As String = "PLCx1_Act" & ACT.No.ToString.PadLeft(3, "0"c) & "_GAl"
+                Dim AlarmID As String = "PLCx" & PlcNo & "_Act" & ACT.No.ToString.PadLeft(3, "0"c) & "_GAl"
                 If Settings.ModuleNamingScheme = MoviconSettings.ModuleNamingSchemeOptions.FourDigit Then
                     'Alarm Tag: PLCx1_ActxxxX_GAl
-                    AlarmID = "PLCx1_Act" & ACT.No.ToString.PadLeft(4, "0"c) & "_GAl"
+                    AlarmID = "PLCx" & PlcNo & "_Act" & ACT.No.ToString.PadLeft(4, "0"c) & "_GAl"
                 End If
                 AddAlarmTextToStringTable(AlarmID, ACT, StringTable)
                 ' Each actuator gets one alarm bit in DB2, eight modules to a byte, starting at
@@ -672,27 +672,27 @@ Namespace EngineeringTools.HMI.Movicon
                 ' at byte 234, so numbers above 1600 would reach their bits.
                 Dim DBX As Integer = CInt(Math.Floor((ACT.No - 1) / 8) + 34)
                 Dim DBB As Integer = (ACT.No - 1) Mod 8
-                AddAlarmVariableToVaribaleTable(AlarmID, $"[DRV]S7 TCP.Sta=PLCx1|Addr=DB2.DBX{DBX}.{DBB}", VarTable)
+                AddAlarmVariableToVaribaleTable(AlarmID, $"[DRV]S7 TCP.Sta=PLCx{PlcNo}|Addr=DB2.DBX{DBX}.{DBB}", VarTable)
             Next
         End Sub
 
         Private Sub GenerateDInAlarms(ByVal StringTable As DataTable, ByVal VarTable As DataTable)
             LogInfo("Generating Digital Inputs")
 
-            Dim DigitalInputs As List(Of DataBase.BatchConfiguration.ControlModules.DIn) = DataBase.BatchConfiguration.PLC.GetPLC(BatchConfig, PlcNo).GetDigitalInputs()
+            Dim DigitalInputs As List(Of SeldaRio.BatchXpert.DataBase.BatchConfiguration.ControlModules.DIn) = SeldaRio.BatchXpert.DataBase.BatchConfiguration.PLC.GetPLC(BatchConfig, PlcNo).GetDigitalInputs()
 
             For Each DIN In DigitalInputs
-                Dim AlarmID As String = "PLCx1_DIn" & DIN.No.ToString.PadLeft(3, "0"c) & "_GAl"
+                Dim AlarmID As String = "PLCx" & PlcNo & "_DIn" & DIN.No.ToString.PadLeft(3, "0"c) & "_GAl"
                 If Settings.ModuleNamingScheme = MoviconSettings.ModuleNamingSchemeOptions.FourDigit Then
                     'Alarm Tag: PLCx1_DInxxxX_GAl
-                    AlarmID = "PLCx1_DIn" & DIN.No.ToString.PadLeft(4, "0"c) & "_GAl"
+                    AlarmID = "PLCx" & PlcNo & "_DIn" & DIN.No.ToString.PadLeft(4, "0"c) & "_GAl"
                 End If
                 AddAlarmTextToStringTable(AlarmID, DIN, StringTable)
                 ' Digital input alarm bits start at byte 234. Module 17 gives DBX236.0. Analog
                 ' inputs start at byte 434, which leaves 200 bytes, room for 1600 inputs.
                 Dim DBX As Integer = CInt(Math.Floor((DIN.No - 1) / 8) + 234)
                 Dim DBB As Integer = (DIN.No - 1) Mod 8
-                AddAlarmVariableToVaribaleTable(AlarmID, $"[DRV]S7 TCP.Sta=PLCx1|Addr=DB2.DBX{DBX}.{DBB}", VarTable)
+                AddAlarmVariableToVaribaleTable(AlarmID, $"[DRV]S7 TCP.Sta=PLCx{PlcNo}|Addr=DB2.DBX{DBX}.{DBB}", VarTable)
             Next
         End Sub
 
@@ -703,12 +703,12 @@ Namespace EngineeringTools.HMI.Movicon
             Dim AIns As List(Of BatchXpert.DataBase.BatchConfiguration.ControlModules.AIn) = BatchXpert.DataBase.BatchConfiguration.PLC.GetPLC(BatchConfig, PlcNo).GetAnalogInputs
 
             For Each AIn As BatchXpert.DataBase.BatchConfiguration.ControlModules.AIn In AIns
-                Dim AlarmID As String = "PLCx1_AIn" & AIn.No.ToString.PadLeft(3, "0"c) & "_GAl"
-                Dim WarnID As String = "PLCx1_AIn" & AIn.No.ToString.PadLeft(3, "0"c) & "_Warn"
+                Dim AlarmID As String = "PLCx" & PlcNo & "_AIn" & AIn.No.ToString.PadLeft(3, "0"c) & "_GAl"
+                Dim WarnID As String = "PLCx" & PlcNo & "_AIn" & AIn.No.ToString.PadLeft(3, "0"c) & "_Warn"
                 If Settings.ModuleNamingScheme = MoviconSettings.ModuleNamingSchemeOptions.FourDigit Then
                     'Alarm Tag: PLCx1_AInxxxX_GAl
-                    AlarmID = "PLCx1_AIn" & AIn.No.ToString.PadLeft(4, "0"c) & "_GAl"
-                    WarnID = "PLCx1_AIn" & AIn.No.ToString.PadLeft(4, "0"c) & "_Warn"
+                    AlarmID = "PLCx" & PlcNo & "_AIn" & AIn.No.ToString.PadLeft(4, "0"c) & "_GAl"
+                    WarnID = "PLCx" & PlcNo & "_AIn" & AIn.No.ToString.PadLeft(4, "0"c) & "_Warn"
                 End If
                 AddAlarmTextToStringTable(AlarmID, AIn, StringTable)
                 ' The alarm row and the warning row carry the same three texts of the module under
@@ -719,13 +719,13 @@ Namespace EngineeringTools.HMI.Movicon
                 ' its alarm and DBX495.1 for its warning.
                 Dim DBX As Integer = CInt(Math.Floor((AIn.No - 1) / 8) + 434)
                 Dim DBB As Integer = (AIn.No - 1) Mod 8
-                AddAlarmVariableToVaribaleTable(AlarmID, $"[DRV]S7 TCP.Sta=PLCx1|Addr=DB2.DBX{DBX}.{DBB}", VarTable)
+                AddAlarmVariableToVaribaleTable(AlarmID, $"[DRV]S7 TCP.Sta=PLCx{PlcNo}|Addr=DB2.DBX{DBX}.{DBB}", VarTable)
                 ' The warning area runs from byte 494 up to byte 554, where the counter alarms
                 ' start. The bit within the byte is the same as for the alarm.
                 DBX = CInt(Math.Floor((AIn.No - 1) / 8) + 494)
                 DBB = (AIn.No - 1) Mod 8
                 ' The warning bit is written with the Warning kind in the last column.
-                AddWarningVariableToVaribaleTable(WarnID, $"[DRV]S7 TCP.Sta=PLCx1|Addr=DB2.DBX{DBX}.{DBB}", VarTable)
+                AddWarningVariableToVaribaleTable(WarnID, $"[DRV]S7 TCP.Sta=PLCx{PlcNo}|Addr=DB2.DBX{DBX}.{DBB}", VarTable)
             Next
         End Sub
 
@@ -733,15 +733,15 @@ Namespace EngineeringTools.HMI.Movicon
             LogInfo("Generating Regulators")
 
             ' Regulators add two text rows and two variable rows per module, like analog inputs.
-            Dim Regulators As List(Of DataBase.BatchConfiguration.ControlModules.PID) = DataBase.BatchConfiguration.PLC.GetPLC(BatchConfig, PlcNo).GetRegulators()
+            Dim Regulators As List(Of SeldaRio.BatchXpert.DataBase.BatchConfiguration.ControlModules.PID) = SeldaRio.BatchXpert.DataBase.BatchConfiguration.PLC.GetPLC(BatchConfig, PlcNo).GetRegulators()
 
             For Each PID In Regulators
-                Dim AlarmID As String = "PLCx1_PID" & PID.No.ToString.PadLeft(3, "0"c) & "_GAl"
-                Dim WarnID As String = "PLCx1_PID" & PID.No.ToString.PadLeft(3, "0"c) & "_Warn"
+                Dim AlarmID As String = "PLCx" & PlcNo & "_PID" & PID.No.ToString.PadLeft(3, "0"c) & "_GAl"
+                Dim WarnID As String = "PLCx" & PlcNo & "_PID" & PID.No.ToString.PadLeft(3, "0"c) & "_Warn"
                 If Settings.ModuleNamingScheme = MoviconSettings.ModuleNamingSchemeOptions.FourDigit Then
                     'Alarm Tag: PLCx1_PIDxxxX_GAl
-                    AlarmID = "PLCx1_PID" & PID.No.ToString.PadLeft(4, "0"c) & "_GAl"
-                    WarnID = "PLCx1_PID" & PID.No.ToString.PadLeft(4, "0"c) & "_Warn"
+                    AlarmID = "PLCx" & PlcNo & "_PID" & PID.No.ToString.PadLeft(4, "0"c) & "_GAl"
+                    WarnID = "PLCx" & PlcNo & "_PID" & PID.No.ToString.PadLeft(4, "0"c) & "_Warn"
                 End If
                 AddAlarmTextToStringTable(AlarmID, PID, StringTable)
                 AddAlarmTextToStringTable(WarnID, PID, StringTable)
@@ -750,10 +750,10 @@ Namespace EngineeringTools.HMI.Movicon
                 ' start at byte 714.
                 Dim DBX As Integer = CInt(Math.Floor((PID.No - 1) / 8) + 634)
                 Dim DBB As Integer = (PID.No - 1) Mod 8
-                AddAlarmVariableToVaribaleTable(AlarmID, $"[DRV]S7 TCP.Sta=PLCx1|Addr=DB2.DBX{DBX}.{DBB}", VarTable)
+                AddAlarmVariableToVaribaleTable(AlarmID, $"[DRV]S7 TCP.Sta=PLCx{PlcNo}|Addr=DB2.DBX{DBX}.{DBB}", VarTable)
                 DBX = CInt(Math.Floor((PID.No - 1) / 8) + 674)
                 DBB = (PID.No - 1) Mod 8
-                AddWarningVariableToVaribaleTable(WarnID, $"[DRV]S7 TCP.Sta=PLCx1|Addr=DB2.DBX{DBX}.{DBB}", VarTable)
+                AddWarningVariableToVaribaleTable(WarnID, $"[DRV]S7 TCP.Sta=PLCx{PlcNo}|Addr=DB2.DBX{DBX}.{DBB}", VarTable)
             Next
         End Sub
 
@@ -761,15 +761,15 @@ Namespace EngineeringTools.HMI.Movicon
             LogInfo("Generating Counters")
 
             ' Counters add two text rows and two variable rows per module, like analog inputs.
-            Dim Counters As List(Of DataBase.BatchConfiguration.ControlModules.Counter) = DataBase.BatchConfiguration.PLC.GetPLC(BatchConfig, PlcNo).GetCounters()
+            Dim Counters As List(Of SeldaRio.BatchXpert.DataBase.BatchConfiguration.ControlModules.Counter) = SeldaRio.BatchXpert.DataBase.BatchConfiguration.PLC.GetPLC(BatchConfig, PlcNo).GetCounters()
 
             For Each CNT In Counters
-                Dim AlarmID As String = "PLCx1_Cnt" & CNT.No.ToString.PadLeft(3, "0"c) & "_GAl"
-                Dim WarnID As String = "PLCx1_Cnt" & CNT.No.ToString.PadLeft(3, "0"c) & "_Warn"
+                Dim AlarmID As String = "PLCx" & PlcNo & "_Cnt" & CNT.No.ToString.PadLeft(3, "0"c) & "_GAl"
+                Dim WarnID As String = "PLCx" & PlcNo & "_Cnt" & CNT.No.ToString.PadLeft(3, "0"c) & "_Warn"
                 If Settings.ModuleNamingScheme = MoviconSettings.ModuleNamingSchemeOptions.FourDigit Then
                     'Alarm Tag: PLCx1_CntxxxX_GAl
-                    AlarmID = "PLCx1_Cnt" & CNT.No.ToString.PadLeft(4, "0"c) & "_GAl"
-                    WarnID = "PLCx1_Cnt" & CNT.No.ToString.PadLeft(4, "0"c) & "_Warn"
+                    AlarmID = "PLCx" & PlcNo & "_Cnt" & CNT.No.ToString.PadLeft(4, "0"c) & "_GAl"
+                    WarnID = "PLCx" & PlcNo & "_Cnt" & CNT.No.ToString.PadLeft(4, "0"c) & "_Warn"
                 End If
                 AddAlarmTextToStringTable(AlarmID, CNT, StringTable)
                 AddAlarmTextToStringTable(WarnID, CNT, StringTable)
@@ -778,11 +778,11 @@ Namespace EngineeringTools.HMI.Movicon
                 ' start at byte 634.
                 Dim DBX As Integer = CInt(Math.Floor((CNT.No - 1) / 8) + 554)
                 Dim DBB As Integer = (CNT.No - 1) Mod 8
-                AddAlarmVariableToVaribaleTable(AlarmID, $"[DRV]S7 TCP.Sta=PLCx1|Addr=DB2.DBX{DBX}.{DBB}", VarTable)
+                AddAlarmVariableToVaribaleTable(AlarmID, $"[DRV]S7 TCP.Sta=PLCx{PlcNo}|Addr=DB2.DBX{DBX}.{DBB}", VarTable)
                 DBX = CInt(Math.Floor((CNT.No - 1) / 8) + 594)
                 DBB = (CNT.No - 1) Mod 8
                 ' This bit is written with the Alarm kind under the _Warn ID.
-                AddAlarmVariableToVaribaleTable(WarnID, $"[DRV]S7 TCP.Sta=PLCx1|Addr=DB2.DBX{DBX}.{DBB}", VarTable)
+                AddAlarmVariableToVaribaleTable(WarnID, $"[DRV]S7 TCP.Sta=PLCx{PlcNo}|Addr=DB2.DBX{DBX}.{DBB}", VarTable)
             Next
         End Sub
 
@@ -791,16 +791,16 @@ Namespace EngineeringTools.HMI.Movicon
 
             ' Each message adds an alarm row and an operator message row, both with the module's
             ' texts.
-            Dim Messages As List(Of DataBase.BatchConfiguration.ControlModules.Msg) = DataBase.BatchConfiguration.PLC.GetPLC(BatchConfig, PlcNo).GetMessages()
+            Dim Messages As List(Of SeldaRio.BatchXpert.DataBase.BatchConfiguration.ControlModules.Msg) = SeldaRio.BatchXpert.DataBase.BatchConfiguration.PLC.GetPLC(BatchConfig, PlcNo).GetMessages()
 
 
             For Each MSG In Messages
-                Dim AlarmID As String = "PLCx1_Msg" & MSG.No.ToString.PadLeft(3, "0"c) & "_GAl"
-                Dim MessageID As String = "PLCx1_Msg" & MSG.No.ToString.PadLeft(3, "0"c) & "_OPMsg"
+                Dim AlarmID As String = "PLCx" & PlcNo & "_Msg" & MSG.No.ToString.PadLeft(3, "0"c) & "_GAl"
+                Dim MessageID As String = "PLCx" & PlcNo & "_Msg" & MSG.No.ToString.PadLeft(3, "0"c) & "_OPMsg"
                 If Settings.ModuleNamingScheme = MoviconSettings.ModuleNamingSchemeOptions.FourDigit Then
                     'Alarm Tag: PLCx1_MsgxxxX_GAl
-                    AlarmID = "PLCx1_Msg" & MSG.No.ToString.PadLeft(4, "0"c) & "_GAl"
-                    MessageID = "PLCx1_Msg" & MSG.No.ToString.PadLeft(4, "0"c) & "_OPMsg"
+                    AlarmID = "PLCx" & PlcNo & "_Msg" & MSG.No.ToString.PadLeft(4, "0"c) & "_GAl"
+                    MessageID = "PLCx" & PlcNo & "_Msg" & MSG.No.ToString.PadLeft(4, "0"c) & "_OPMsg"
                 End If
                 AddAlarmTextToStringTable(AlarmID, MSG, StringTable)
                 AddAlarmTextToStringTable(MessageID, MSG, StringTable)
@@ -809,11 +809,11 @@ Namespace EngineeringTools.HMI.Movicon
                 ' unit bits start at byte 778.
                 Dim DBX As Integer = CInt(Math.Floor((MSG.No - 1) / 8) + 714)
                 Dim DBB As Integer = (MSG.No - 1) Mod 8
-                AddAlarmVariableToVaribaleTable(AlarmID, $"[DRV]S7 TCP.Sta=PLCx1|Addr=DB2.DBX{DBX}.{DBB}", VarTable)
+                AddAlarmVariableToVaribaleTable(AlarmID, $"[DRV]S7 TCP.Sta=PLCx{PlcNo}|Addr=DB2.DBX{DBX}.{DBB}", VarTable)
                 DBX = CInt(Math.Floor((MSG.No - 1) / 8) + 746)
                 DBB = (MSG.No - 1) Mod 8
                 ' The operator message bit is written with the Message kind in the last column.
-                AddMessageVariableToVaribaleTable(MessageID, $"[DRV]S7 TCP.Sta=PLCx1|Addr=DB2.DBX{DBX}.{DBB}", VarTable)
+                AddMessageVariableToVaribaleTable(MessageID, $"[DRV]S7 TCP.Sta=PLCx{PlcNo}|Addr=DB2.DBX{DBX}.{DBB}", VarTable)
             Next
 
         End Sub
@@ -823,20 +823,20 @@ Namespace EngineeringTools.HMI.Movicon
 
             ' Units are not control modules, so their texts are added directly rather than through
             ' AddAlarmTextToStringTable.
-            Dim Units As List(Of DataBase.BatchConfiguration.Unit) = DataBase.BatchConfiguration.PLC.GetPLC(BatchConfig, PlcNo).GetUnits()
+            Dim Units As List(Of SeldaRio.BatchXpert.DataBase.BatchConfiguration.Unit) = SeldaRio.BatchXpert.DataBase.BatchConfiguration.PLC.GetPLC(BatchConfig, PlcNo).GetUnits()
 
 
             ' Per unit, two text rows and two variable rows are written.
             For Each U In Units
                 'Tag Sample: PLCx1_Unit001_GAl 
                 'Per Unit there is a MessageI/OAlarm (MesAlm) and an Operator Message (OpMsg)
-                Dim MesAlmID As String = "PLCx1_Unit" & U.No.ToString.PadLeft(3, "0"c) & "_GAl"
-                Dim OpMsgID As String = "PLCx1_Unit" & U.No.ToString.PadLeft(3, "0"c) & "_OPMsg"
+                Dim MesAlmID As String = "PLCx" & PlcNo & "_Unit" & U.No.ToString.PadLeft(3, "0"c) & "_GAl"
+                Dim OpMsgID As String = "PLCx" & PlcNo & "_Unit" & U.No.ToString.PadLeft(3, "0"c) & "_OPMsg"
 
                 If Settings.ModuleNamingScheme = MoviconSettings.ModuleNamingSchemeOptions.FourDigit Then
                     'Alarm Tag: PLCx1_UnitxxxX_GAl
-                    MesAlmID = "PLCx1_Unit" & U.No.ToString.PadLeft(4, "0"c) & "_GAl"
-                    OpMsgID = "PLCx1_Unit" & U.No.ToString.PadLeft(4, "0"c) & "_OPMsg"
+                    MesAlmID = "PLCx" & PlcNo & "_Unit" & U.No.ToString.PadLeft(4, "0"c) & "_GAl"
+                    OpMsgID = "PLCx" & PlcNo & "_Unit" & U.No.ToString.PadLeft(4, "0"c) & "_OPMsg"
                 End If
 
                 'General Text Format:
@@ -861,10 +861,10 @@ Namespace EngineeringTools.HMI.Movicon
                 Dim DBB As Integer = (U.No - 1) Mod 8
                 ' The unit's _GAl bit is typed WatchDogAlarm, and the _OPMsg bit below it is typed
                 ' OperatorRequest.
-                AddWatchDogAlarmVariableToVaribaleTable(MesAlmID, $"[DRV]S7 TCP.Sta=PLCx1|Addr=DB2.DBX{DBX}.{DBB}", VarTable)
+                AddWatchDogAlarmVariableToVaribaleTable(MesAlmID, $"[DRV]S7 TCP.Sta=PLCx{PlcNo}|Addr=DB2.DBX{DBX}.{DBB}", VarTable)
                 DBX = CInt(Math.Floor((U.No - 1) / 8) + 798)
                 DBB = (U.No - 1) Mod 8
-                AddOperatorRequestVariableToVaribaleTable(OpMsgID, $"[DRV]S7 TCP.Sta=PLCx1|Addr=DB2.DBX{DBX}.{DBB}", VarTable)
+                AddOperatorRequestVariableToVaribaleTable(OpMsgID, $"[DRV]S7 TCP.Sta=PLCx{PlcNo}|Addr=DB2.DBX{DBX}.{DBB}", VarTable)
             Next
 
         End Sub

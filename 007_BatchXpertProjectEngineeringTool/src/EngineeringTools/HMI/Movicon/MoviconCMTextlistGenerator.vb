@@ -131,7 +131,7 @@ Namespace EngineeringTools.HMI.Movicon
             ' The slot logic requires the list to be ordered by ascending No, with unique values
             ' of 1 or more. An entry that breaks this is never matched, and neither is any entry
             ' after it.
-            Dim Ccls As List(Of Act) = PLC.GetPLC(Me.BatchConfig, PlcNo).GetActuators()
+            Dim Ccls As List(Of Act) = BatchConfiguration.PLC.GetPLC(Me.BatchConfig, PlcNo).GetActuators()
 
             Dim Count As Integer = 0
             Dim Index As Integer = 1
@@ -192,7 +192,7 @@ Namespace EngineeringTools.HMI.Movicon
             Me.LogInfo("Generating Digital Inputs")
 
             ' Same slot scheme and ordering rule as GenerateActTextList.
-            Dim Ccls As List(Of DIn) = PLC.GetPLC(Me.BatchConfig, PlcNo).GetDigitalInputs()
+            Dim Ccls As List(Of DIn) = BatchConfiguration.PLC.GetPLC(Me.BatchConfig, PlcNo).GetDigitalInputs()
 
             Dim Count As Integer = 0
             Dim Index As Integer = 1
@@ -240,7 +240,7 @@ Namespace EngineeringTools.HMI.Movicon
             Me.LogInfo("Generating Analog Inputs")
 
             ' Same slot scheme and ordering rule as GenerateActTextList.
-            Dim Ccls As List(Of AIn) = PLC.GetPLC(Me.BatchConfig, PlcNo).GetAnalogInputs()
+            Dim Ccls As List(Of AIn) = BatchConfiguration.PLC.GetPLC(Me.BatchConfig, PlcNo).GetAnalogInputs()
 
             Dim Count As Integer = 0
             Dim Index As Integer = 1
@@ -301,7 +301,7 @@ Namespace EngineeringTools.HMI.Movicon
             Me.LogInfo("Generating Regulators")
 
             ' Same slot scheme and ordering rule as GenerateActTextList.
-            Dim Ccls As List(Of PID) = PLC.GetPLC(Me.BatchConfig, PlcNo).GetRegulators()
+            Dim Ccls As List(Of PID) = BatchConfiguration.PLC.GetPLC(Me.BatchConfig, PlcNo).GetRegulators()
 
             Dim Count As Integer = 0
             Dim Index As Integer = 1
@@ -358,7 +358,7 @@ Namespace EngineeringTools.HMI.Movicon
             Me.LogInfo("Generating Counters")
 
             ' Same slot scheme and ordering rule as GenerateActTextList.
-            Dim Ccls As List(Of Counter) = PLC.GetPLC(Me.BatchConfig, PlcNo).GetCounters()
+            Dim Ccls As List(Of Counter) = BatchConfiguration.PLC.GetPLC(Me.BatchConfig, PlcNo).GetCounters()
 
             Dim Count As Integer = 0
             Dim Index As Integer = 1
@@ -415,7 +415,7 @@ Namespace EngineeringTools.HMI.Movicon
             Me.LogInfo("Generating Messages")
 
             ' Same slot scheme and ordering rule as GenerateActTextList.
-            Dim Ccls As List(Of Msg) = PLC.GetPLC(Me.BatchConfig, PlcNo).GetMessages()
+            Dim Ccls As List(Of Msg) = BatchConfiguration.PLC.GetPLC(Me.BatchConfig, PlcNo).GetMessages()
 
             Dim Count As Integer = 0
             Dim Index As Integer = 1
@@ -463,7 +463,7 @@ Namespace EngineeringTools.HMI.Movicon
             Me.LogInfo("Generating Switches")
 
             ' Same slot scheme and ordering rule as GenerateActTextList.
-            Dim Ccls As List(Of [Switch]) = PLC.GetPLC(Me.BatchConfig, PlcNo).GetSwitches()
+            Dim Ccls As List(Of [Switch]) = BatchConfiguration.PLC.GetPLC(Me.BatchConfig, PlcNo).GetSwitches()
 
             Dim Count As Integer = 0
             Dim Index As Integer = 1
@@ -514,7 +514,7 @@ Namespace EngineeringTools.HMI.Movicon
         Private Sub GenerateUnitTextList(table As DataTable)
             Me.LogInfo("Generating Units")
 
-            Dim Units As List(Of Unit) = PLC.GetPLC(Me.BatchConfig, PlcNo).GetUnits()
+            Dim Units As List(Of Unit) = BatchConfiguration.PLC.GetPLC(Me.BatchConfig, PlcNo).GetUnits()
 
             Dim Count As Integer = 0
             Dim Index As Integer = 1

@@ -40,7 +40,7 @@ Namespace EngineeringTools.HMI.Movicon
             Next
             ' In combined style all four files are written even when a flag is off, and a skipped
             ' list is written from an empty table.
-            If Me.Settings.UnitTextlistGenerationStyle = MoviconSettings.UnitTextlistGenerationStyleOptions.CombineToFourFiles Then
+            If Me.Settings.UnitTextlistGenerationStyle = MoviconSettings.UnitTextListStyle.AllUnitsInOneFile Then
                 Dim w As New SeldaRio.Strings.CSVStringWriter() With {.HeaderToken = "//", .Delimiter = ";"c}
                 Dim PathPhases As String = $"{Me.OutputPath}\PLC{PlcNo}_Unit_Phases.csv"
                 Dim fiPhases As New IO.FileInfo(PathPhases)
@@ -95,7 +95,7 @@ Namespace EngineeringTools.HMI.Movicon
             Dim PhasesT2 As New Text.StringBuilder
             ' The list is positional: each slot ends with "|", and slot i holds the text of phase
             ' number i, counting from 0. A number with no phase leaves its slot empty.
-            For j = 1 To Phases(Phases.Count - 1).No
+            For j = 0 To Phases(Phases.Count - 1).No
                 ' Only one pointer walks the phase list, so phases must come sorted by ascending
                 ' No. A phase that is out of order never matches, and neither does any phase after
                 ' it.
@@ -126,7 +126,7 @@ Namespace EngineeringTools.HMI.Movicon
                 Next
                 Table.Rows.Add($"PLCx{Me.PlcNo}_Unit{Unit.No.ToString("000")}_Name", Unit.Data.Item("TEXT_0"), Unit.Data.Item("TEXT_1"), Unit.Data.Item("TEXT_2"))
             End If
-            If Me.Settings.UnitTextlistGenerationStyle = MoviconSettings.UnitTextlistGenerationStyleOptions.CombineToFourFiles Then
+            If Me.Settings.UnitTextlistGenerationStyle = MoviconSettings.UnitTextListStyle.AllUnitsInOneFile Then
                 Return Table
             Else
                 Dim w As New SeldaRio.Strings.CSVStringWriter() With {.HeaderToken = "//"}
@@ -157,7 +157,7 @@ Namespace EngineeringTools.HMI.Movicon
                     Table.Rows.Add($"PLCx{Me.PlcNo}_Unit{Unit.No.ToString("000")}_Property{p.No.ToString("00")}_UoM", p.UnitOfMeasurement, p.UnitOfMeasurement, p.UnitOfMeasurement)
                 Next
             End If
-            If Me.Settings.UnitTextlistGenerationStyle = MoviconSettings.UnitTextlistGenerationStyleOptions.CombineToFourFiles Then
+            If Me.Settings.UnitTextlistGenerationStyle = MoviconSettings.UnitTextListStyle.AllUnitsInOneFile Then
                 Return Table
             Else
                 Dim w As New SeldaRio.Strings.CSVStringWriter() With {.HeaderToken = "//"}
@@ -203,7 +203,7 @@ Namespace EngineeringTools.HMI.Movicon
             Else
                 Table.Rows.Add($"PLCx{Me.PlcNo}_Unit{Unit.No.ToString("000")}_Recipes", RecipesT0.ToString, RecipesT1.ToString, RecipesT2.ToString)
             End If
-            If Me.Settings.UnitTextlistGenerationStyle = MoviconSettings.UnitTextlistGenerationStyleOptions.CombineToFourFiles Then
+            If Me.Settings.UnitTextlistGenerationStyle = MoviconSettings.UnitTextListStyle.AllUnitsInOneFile Then
                 Return Table
             Else
                 Dim w As New SeldaRio.Strings.CSVStringWriter() With {.HeaderToken = "//"}
@@ -264,7 +264,7 @@ Namespace EngineeringTools.HMI.Movicon
             Table.Rows.Add($"PLCx{Me.PlcNo}_Unit{Unit.No}_Parameters", ColumnsT0.ToString, ColumnsT1.ToString, ColumnsT2.ToString)
             ' The unit-of-measure row is the same in all three language columns.
             Table.Rows.Add($"PLCx{Me.PlcNo}_Unit{Unit.No}_ParameterUOM", UoMs.ToString, UoMs.ToString, UoMs.ToString)
-            If Me.Settings.UnitTextlistGenerationStyle = MoviconSettings.UnitTextlistGenerationStyleOptions.CombineToFourFiles Then
+            If Me.Settings.UnitTextlistGenerationStyle = MoviconSettings.UnitTextListStyle.AllUnitsInOneFile Then
                 Return Table
             Else
                 Dim w As New SeldaRio.Strings.CSVStringWriter() With {.HeaderToken = "//"}

@@ -186,7 +186,7 @@ Namespace EngineeringTools.HMI.WinCCFlexible
             table.Rows.Add("Recipe", "", "", "*", LanguageText("????", 0), LanguageText("????", 1), LanguageText("????", 2))
 
 
-            For Each ba In GetBatchAreaForPLC(PLC.GetPLC(BatchConfig, PlcNo))
+            For Each ba In GetBatchAreaForPLC(BatchConfiguration.PLC.GetPLC(BatchConfig, PlcNo))
                 For Each currentRecipe In ba.GetRecipes()
                     table.Rows.Add("Recipe", "", "", currentRecipe.No, LanguageText(currentRecipe.Data, 0), LanguageText(currentRecipe.Data, 1), LanguageText(currentRecipe.Data, 2))
                 Next currentRecipe
@@ -197,7 +197,7 @@ Namespace EngineeringTools.HMI.WinCCFlexible
             table.Rows.Add("UnitPhases", "R", "Unit Phases", "", "", "")
             table.Rows.Add("UnitPhases", "", "", "*", LanguageText("????", 0), LanguageText("????", 1), LanguageText("????", 2))
 
-            For Each ba In GetBatchAreaForPLC(PLC.GetPLC(BatchConfig, PlcNo))
+            For Each ba In GetBatchAreaForPLC(BatchConfiguration.PLC.GetPLC(BatchConfig, PlcNo))
                 For Each cl In ba.GetClasses()
                     For Each ph In cl.GetPhases()
                         For Each un In cl.GetUnits()
@@ -216,7 +216,7 @@ Namespace EngineeringTools.HMI.WinCCFlexible
             table.Rows.Add("UnitParameters", "R", "Unit Parameters", "", "", "")
             table.Rows.Add("UnitParameters", "", "", "*", LanguageText("????", 0), LanguageText("????", 1), LanguageText("????", 2))
 
-            For Each ba In GetBatchAreaForPLC(PLC.GetPLC(BatchConfig, PlcNo))
+            For Each ba In GetBatchAreaForPLC(BatchConfiguration.PLC.GetPLC(BatchConfig, PlcNo))
                 For Each cl In ba.GetClasses()
                     For Each ph In cl.GetPhases()
                         For Each un In cl.GetUnits()

@@ -109,10 +109,8 @@ Namespace EngineeringTools.HMI.WinCCTiaPortal
                 GenerateTLEnumerationValues(table, culture, bXlang)
             End If
 
-            ' OutputPath is joined to the file name without a separator, so it must already end
-            ' with one. Each culture gets its own file per PLC, for example
-            ' PLC1_TextLists_de-DE.xlsx.
-            Dim fn As String = $"{OutputPath}PLC{PlcNo}_TextLists_{culture.Name}.xlsx"
+            ' Each culture gets its own file per PLC, for example PLC1_TextLists_de-DE.xlsx.
+            Dim fn As String = $"{OutputPath}\PLC{PlcNo}_TextLists_{culture.Name}.xlsx"
             Dim fi As New IO.FileInfo(fn)
 
             If Not fi.Directory.Exists Then fi.Directory.Create()
@@ -397,7 +395,7 @@ Namespace EngineeringTools.HMI.WinCCTiaPortal
             ApendRow(table, {"UnitRecipeList_0", "UnitRecipeList", "True", "0", "", ""})
             Dim reader As New RecipeReader(BatchConfig)
 
-            Dim targetPlc = PLC.GetPLC(BatchConfig, PlcNo)
+            Dim targetPlc = BatchConfiguration.PLC.GetPLC(BatchConfig, PlcNo)
             Dim count = 0
             For Each unit In targetPlc.GetUnits()
                 ' The running index restarts for each unit, so every unit's compact list begins at
@@ -424,7 +422,7 @@ Namespace EngineeringTools.HMI.WinCCTiaPortal
         ''' phases and parameters are not written twice.
         ''' </summary>
         Private Function GetBatchAreaForPLC(plcNo As Integer) As List(Of BatchArea)
-            Dim units = PLC.GetPLC(BatchConfig, plcNo).GetUnits()
+            Dim units = BatchConfiguration.PLC.GetPLC(BatchConfig, plcNo).GetUnits()
 
             Dim nos As New List(Of Integer)
             Dim tableList = New List(Of BatchArea)

@@ -62,6 +62,11 @@ Public MustInherit Class DatabaseControlModuleBase
         End Get
     End Property
 
+    ''' <summary>The module of the given number of a PLC; throws when there is none.</summary>
+    Protected Shared Function Find(Of T As {DatabaseControlModuleBase, New})(ByVal bc As BatchConfig, ByVal table As String, ByVal no As Integer, ByVal plcNo As Integer) As T
+        Return Read(Of T)(bc, Nothing, table, String.Format("NO = {0} AND BC_PLC_NO = {1}", no, plcNo)).Single
+    End Function
+
     ''' <summary>The units the module is assigned to (BC_UNIT_CM), on any PLC.</summary>
     Public Function GetUnits() As List(Of Unit)
         Dim type As String = Data.Table.TableName.Substring(3)
@@ -106,14 +111,26 @@ End Class
 
 Public Class AIn
     Inherits DatabaseControlModuleBase
+
+    Public Shared Function GetModule(ByVal bc As BatchConfig, ByVal no As Integer, ByVal plcNo As Integer) As AIn
+        Return Find(Of AIn)(bc, "BC_AIN", no, plcNo)
+    End Function
 End Class
 
 Public Class PID
     Inherits DatabaseControlModuleBase
+
+    Public Shared Function GetModule(ByVal bc As BatchConfig, ByVal no As Integer, ByVal plcNo As Integer) As PID
+        Return Find(Of PID)(bc, "BC_PID", no, plcNo)
+    End Function
 End Class
 
 Public Class Counter
     Inherits DatabaseControlModuleBase
+
+    Public Shared Function GetModule(ByVal bc As BatchConfig, ByVal no As Integer, ByVal plcNo As Integer) As Counter
+        Return Find(Of Counter)(bc, "BC_COUNTER", no, plcNo)
+    End Function
 End Class
 
 Public Class Msg
@@ -138,5 +155,9 @@ End Class
 
 Public Class FC
     Inherits DatabaseControlModuleBase
+
+    Public Shared Function GetModule(ByVal bc As BatchConfig, ByVal no As Integer, ByVal plcNo As Integer) As FC
+        Return Find(Of FC)(bc, "BC_FC", no, plcNo)
+    End Function
 End Class
 End Namespace
