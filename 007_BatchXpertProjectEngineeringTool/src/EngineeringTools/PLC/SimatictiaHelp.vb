@@ -3,18 +3,14 @@ Namespace EngineeringTools.PLC
 ''' The help of the TIA Portal 1200 symbol table generator.
 ''' </summary>
 Public Class SimatictiaHelp
-    Inherits Form
-
-    Friend ReadOnly HelpText As New TextBox With {.Dock = DockStyle.Fill, .Multiline = True, .ReadOnly = True, .Text = String.Join(Environment.NewLine, {
-        "Choose the PLC, the module types and the output folder, then generate the symbol table:",
-        "",
-        "'PLC<n> Symbolic.xlsx' lists a tag for the IO address of every module that has one, to import as a PLC tag table in the TIA Portal.",
-        "With 'GenerateActFeedbacks' in the settings, the feedback inputs of the actuators are listed too."})}
+    Inherits ToolHelpForm
 
     Public Sub New()
-        Text = "Help"
-        ClientSize = New Size(520, 200)
-        Controls.Add(HelpText)
+        MyBase.New(
+            "Choose the PLC, the module types and the output folder, then generate the symbol table:",
+            "",
+            "'PLC<n> Symbolic.xlsx' lists a tag for the IO address of every module that has one, to import as a PLC tag table in the TIA Portal.",
+            "With 'GenerateActFeedbacks' in the settings, the feedback inputs of the actuators are listed too.")
     End Sub
 End Class
 End Namespace

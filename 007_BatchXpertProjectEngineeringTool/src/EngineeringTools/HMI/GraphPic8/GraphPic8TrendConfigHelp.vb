@@ -3,19 +3,15 @@ Namespace EngineeringTools.HMI.GraphPic8
 ''' The help of the GraphPic 8 trend configuration generator.
 ''' </summary>
 Public Class GraphPic8TrendConfigHelp
-    Inherits Form
-
-    Friend ReadOnly HelpText As New TextBox With {.Dock = DockStyle.Fill, .Multiline = True, .ReadOnly = True, .Text = String.Join(Environment.NewLine, {
-        "Choose the PLC, the module types and the output folder, then generate the trend configuration:",
-        "",
-        "'MRSConfig.xml' gets a trend variable for every analog module (analog inputs, regulators, counters, frequency converters), and a view file is written for each module and each unit.",
-        "When an existing configuration is chosen, its variables are kept and the new ones are added; otherwise the default template is used.",
-        "The colours and recording settings of the variables come from the settings, by engineering unit."})}
+    Inherits ToolHelpForm
 
     Public Sub New()
-        Text = "Help"
-        ClientSize = New Size(560, 220)
-        Controls.Add(HelpText)
+        MyBase.New(
+            "Choose the PLC, the module types and the output folder, then generate the trend configuration:",
+            "",
+            "'MRSConfig.xml' gets a trend variable for every analog module (analog inputs, regulators, counters, frequency converters), and a view file is written for each module and each unit.",
+            "When an existing configuration is chosen, its variables are kept and the new ones are added; otherwise the default template is used.",
+            "The colours and recording settings of the variables come from the settings, by engineering unit.")
     End Sub
 End Class
 End Namespace
