@@ -252,7 +252,7 @@ Partial Class NewProjectFile
         Me.FileNameSelectionTextBoxDBFilename.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Left) _
             Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
         Me.FileNameSelectionTextBoxDBFilename.AutoSizeMode = System.Windows.Forms.AutoSizeMode.GrowAndShrink
-        Me.FileNameSelectionTextBoxDBFilename.FileFilter = "Backup file|*.bak|Data file|*mdf"
+        Me.FileNameSelectionTextBoxDBFilename.FileFilter = "Backup file|*.bak|Data file|*.mdf"
         Me.FileNameSelectionTextBoxDBFilename.FileNameString = "C:\Daten\Backup\BatchConfig.bak"
         Me.FileNameSelectionTextBoxDBFilename.InvalidFileNameColor = System.Drawing.Color.Salmon
         Me.FileNameSelectionTextBoxDBFilename.Location = New System.Drawing.Point(162, 42)

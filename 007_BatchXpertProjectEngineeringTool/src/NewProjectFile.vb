@@ -74,8 +74,8 @@ Public Class NewProjectFile
     ''' "C:\BxProject\" and "Line1" give C:\BxProject\Line1\Line1.bxproj.
     ''' </summary>
     Private Sub CreateProject()
-        Dim dirname As IO.DirectoryInfo = Me.FileNameSelectionTextBox.DirectoryName
-        Dim projName As String = Me.TextBoxProjectName.Text
+        Dim dirname As IO.DirectoryInfo = Me.Invoke(Function() Me.FileNameSelectionTextBox.DirectoryName)
+        Dim projName As String = Me.Invoke(Function() Me.TextBoxProjectName.Text)
 
         Dim newDir As New IO.DirectoryInfo(IO.Path.Combine(dirname.FullName, projName))
 
@@ -159,9 +159,9 @@ Public Class NewProjectFile
             Dim BackupFileName As String = Me.Invoke(Function() Me.FileNameSelectionTextBoxVisuBackup.FileName.FullName)
             _Log.Info("Creating HMI project from backup file '{0}'", BackupFileName)
 
-            ' This fixed temp folder is also used by CreateDBFromBxBack. It is cleared before and
+            ' This fixed folder in the user's temp folder is also used by CreateDBFromBxBack. It is cleared before and
             ' after each use so leftovers from an earlier run never mix in.
-            Dim TempDirectory As New IO.DirectoryInfo(IO.Path.Combine("C:\Temp", "CreateNewProjectFileTemp"))
+            Dim TempDirectory As New IO.DirectoryInfo(IO.Path.Combine(IO.Path.GetTempPath(), "CreateNewProjectFileTemp"))
             If TempDirectory.Exists Then TempDirectory.Delete(True)
 
             Try
@@ -177,8 +177,9 @@ Public Class NewProjectFile
                 _Log.Debug("Extracting HMI directory from backup file")
                 Zipper.ExtractAll(IO.Path.Combine(TempDirectory.FullName, "GraphPic8.Project.zip"), IO.Path.Combine(ProjDirectory.FullName, "Visu"))
 
-                _Log.Debug("Fixing database file accesses in '{0}'", TempDirectory.FullName)
-                BatchXpert.Filesystem.FilesystemTools.FixGraphPicFileAccesses(TempDirectory)
+                Dim VisuDirectory As New IO.DirectoryInfo(IO.Path.Combine(ProjDirectory.FullName, "Visu"))
+                _Log.Debug("Fixing database file accesses in '{0}'", VisuDirectory.FullName)
+                BatchXpert.Filesystem.FilesystemTools.FixGraphPicFileAccesses(VisuDirectory)
 
             Finally
                 TempDirectory.Delete(True)
@@ -206,7 +207,7 @@ Public Class NewProjectFile
         ElseIf Me.Invoke(Function() Me.RadioButtonDBBackup.Checked) Then
             _Log.Info("Creating database from BatchXpert backup file")
 
-            CreateDBFromBxBack(Me.FileNameSelectionTextBoxDBBackup.FileName, ProjDirectory)
+            CreateDBFromBxBack(Me.Invoke(Function() Me.FileNameSelectionTextBoxDBBackup.FileName), ProjDirectory)
 
         ElseIf Me.Invoke(Function() Me.RadioButtonDBExisting.Checked) Then
             Dim ext = Me.Invoke(Function() Me.FileNameSelectionTextBoxDBFilename.FileName.Extension.ToLower)
@@ -255,7 +256,7 @@ Public Class NewProjectFile
 
     Private Sub CreateDBFromBxBack(ByVal bakFile As IO.FileInfo, ByVal ProjDirectory As IO.DirectoryInfo)
 
-        Dim TempDirectory As New IO.DirectoryInfo(IO.Path.Combine("C:\Temp", "CreateNewProjectFileTemp"))
+        Dim TempDirectory As New IO.DirectoryInfo(IO.Path.Combine(IO.Path.GetTempPath(), "CreateNewProjectFileTemp"))
         If TempDirectory.Exists Then TempDirectory.Delete(True)
 
         Try

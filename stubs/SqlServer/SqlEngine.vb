@@ -1,6 +1,6 @@
 ' Part of the SQL Server stand-in: runs T-SQL batches on SQLite. It rewrites only what SQLite
 ' lacks and the suite's SQL uses: dbo and three-part names (other databases are attached), TOP,
-' INSERT without INTO, 0x literals, some T-SQL functions, IDENTITY, IF [NOT] EXISTS ... ELSE, DELETEs one after the other without semicolons, BACKUP/RESTORE/CREATE/DROP DATABASE,
+' INSERT without INTO, 0x literals, some T-SQL functions, IDENTITY, IF [NOT] EXISTS ... ELSE, DELETEs one after the other without semicolons, BACKUP/RESTORE (FILELISTONLY, WITH MOVE)/CREATE/DROP DATABASE, sp_detach_db,
 ' and the catalog views sys.databases / sysdatabases and INFORMATION_SCHEMA.
 Imports System.Text.RegularExpressions
 Imports Mono.Data.Sqlite
@@ -46,6 +46,8 @@ Public Class SqlEngine
     Private ReadOnly _folder As String
     Private _connection As SqliteConnection
     Private _parameters As Dictionary(Of String, Object)
+    ''' <summary>Where RESTORE ... WITH MOVE put the files of a database: "name.mdf"/"name.ldf" to a path.</summary>
+    Private Shared ReadOnly _moves As New Dictionary(Of String, String)
     Private _formatOnly, _browse As Boolean
 
     Public Property CurrentDatabase As String = "master"
@@ -189,9 +191,31 @@ Public Class SqlEngine
             If chosen.Trim() <> "" Then Execute(chosen, results)
             Return
         End If
-        m = Regex.Match(statement, "^\s*(BACKUP|RESTORE)\s+DATABASE\s+\[?(\w+)\]?\s+(?:TO|FROM)\s+DISK\s*=\s*(?:N?'([^']*)'|(@\w+))", Options)
+        m = Regex.Match(statement, "^\s*RESTORE\s+FILELISTONLY\s+FROM\s+DISK\s*=\s*(N?'[^']*'|@\w+)", Options)
         If m.Success Then
-            Backup(m.Groups(1).Value.ToUpper() = "BACKUP", m.Groups(2).Value, If(m.Groups(4).Success, CStr(_parameters(m.Groups(4).Value)), m.Groups(3).Value))
+            ' A backup holds one data file and one log file, named after the backup.
+            Dim name As String = Path.GetFileNameWithoutExtension(Value(m.Groups(1).Value))
+            results.Add(New StatementResult With {
+                .Columns = {"LogicalName", "PhysicalName", "Type"}.Select(Function(c) New Column With {.Name = c, .Kind = Kind.NVarChar}).ToList(),
+                .Rows = New List(Of Object()) From {New Object() {name, name & ".mdf", "D"}, New Object() {name & "_log", name & "_log.ldf", "L"}}})
+            Return
+        End If
+        m = Regex.Match(statement, "^\s*(BACKUP|RESTORE)\s+DATABASE\s+\[?(\w+)\]?\s+(?:TO|FROM)\s+DISK\s*=\s*(N?'[^']*'|@\w+)", Options)
+        If m.Success Then
+            Dim isBackup As Boolean = m.Groups(1).Value.ToUpper() = "BACKUP"
+            ' RESTORE makes the database it names; its data file goes where WITH MOVE puts it
+            ' when the database is detached.
+            If Not isBackup AndAlso Not DatabaseExists(m.Groups(2).Value) Then CreateOrDrop(True, m.Groups(2).Value)
+            For Each move As Match In Regex.Matches(statement, "\bMOVE\s+(N?'[^']*'|@\w+)\s+TO\s+(N?'[^']*'|@\w+)", Options)
+                _moves(m.Groups(2).Value.ToLower() & If(Value(move.Groups(1).Value).EndsWith("_log"), ".ldf", ".mdf")) = Value(move.Groups(2).Value)
+            Next
+            Backup(isBackup, m.Groups(2).Value, Value(m.Groups(3).Value))
+            results.Add(New StatementResult)
+            Return
+        End If
+        m = Regex.Match(statement, "^\s*EXEC(?:UTE)?\s+sp_detach_db\s+(N?'[^']*'|@\w+|\[?\w+\]?)", Options)
+        If m.Success Then
+            Detach(Value(m.Groups(1).Value).Trim("["c, "]"c))
             results.Add(New StatementResult)
             Return
         End If
@@ -296,6 +320,29 @@ Public Class SqlEngine
             IO.File.Copy(file, DatabaseFile(database), True)
             If reopen Then Open()
         End If
+    End Sub
+
+    ''' <summary>The text of a literal ('...' or N'...') or the value of a parameter.</summary>
+    Private Function Value(ByVal token As String) As String
+        If token.StartsWith("@") Then Return CStr(_parameters(token))
+        Return token.Substring(token.IndexOf("'"c) + 1).TrimEnd("'"c).Replace("''", "'")
+    End Function
+
+    ''' <summary>
+    ''' Detaching leaves the database's file where RESTORE ... WITH MOVE put its data file (with an
+    ''' empty log file beside it) and removes the database from the server.
+    ''' </summary>
+    Private Sub Detach(ByVal database As String)
+        If Not DatabaseExists(database) OrElse database.Equals("master", StringComparison.OrdinalIgnoreCase) Then Throw New SqlError(3701, String.Format("Cannot detach the database '{0}' because it does not exist.", database))
+        Dim file As String = DatabaseFile(database)
+        Dim target As String = Nothing
+        If _moves.TryGetValue(database.ToLower() & ".mdf", target) Then
+            If Path.DirectorySeparatorChar = "/"c Then target = target.Replace("\"c, "/"c)
+            IO.File.Copy(file, target, True)
+            Dim log As String = Nothing
+            If _moves.TryGetValue(database.ToLower() & ".ldf", log) Then IO.File.WriteAllBytes(If(Path.DirectorySeparatorChar = "/"c, log.Replace("\"c, "/"c), log), {})
+        End If
+        IO.File.Delete(file)
     End Sub
 
     Private Sub CreateOrDrop(ByVal create As Boolean, ByVal database As String)
