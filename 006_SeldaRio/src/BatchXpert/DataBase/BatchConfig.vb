@@ -4,7 +4,7 @@ Imports SeldaRio.BatchXpert.Configuration
 Namespace BatchXpert.DataBase
 ''' <summary>
 ''' The BatchXpert configuration database. Load reads every table into DataSet, by its name; the
-''' readers of BatchConfiguration work on those tables and load them on first use.
+''' readers of BatchConfiguration read each table they use on first use.
 ''' </summary>
 Public Class BatchConfig
 
@@ -31,15 +31,19 @@ Public Class BatchConfig
             adapter.Fill(names)
         End Using
         For Each row As DataRow In names.Rows
-            Using adapter As New SqlDataAdapter("SELECT * FROM [" & CStr(row(0)).Replace("]", "]]") & "]", SQLConnection)
-                adapter.Fill(DataSet, CStr(row(0)))
-            End Using
+            Fill(CStr(row(0)))
         Next
     End Sub
 
-    ''' <summary>The rows of a table that match the filter, in the given order; loads the database first if needed.</summary>
+    Private Sub Fill(ByVal table As String)
+        Using adapter As New SqlDataAdapter("SELECT * FROM [" & table.Replace("]", "]]") & "]", SQLConnection)
+            adapter.Fill(DataSet, table)
+        End Using
+    End Sub
+
+    ''' <summary>The rows of a table that match the filter, in the given order; reads the table first if needed.</summary>
     Friend Function Rows(ByVal table As String, ByVal filter As String, Optional ByVal sort As String = "NO") As DataRow()
-        If DataSet.Tables.Count = 0 Then Load()
+        If DataSet.Tables(table) Is Nothing Then Fill(table)
         Return DataSet.Tables(table).Select(filter, sort)
     End Function
 End Class
