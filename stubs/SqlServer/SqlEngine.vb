@@ -207,7 +207,7 @@ Public Class SqlEngine
             ' when the database is detached.
             If Not isBackup AndAlso Not DatabaseExists(m.Groups(2).Value) Then CreateOrDrop(True, m.Groups(2).Value)
             For Each move As Match In Regex.Matches(statement, "\bMOVE\s+(N?'[^']*'|@\w+)\s+TO\s+(N?'[^']*'|@\w+)", Options)
-                _moves(m.Groups(2).Value.ToLower() & If(Value(move.Groups(1).Value).EndsWith("_log"), ".ldf", ".mdf")) = Value(move.Groups(2).Value)
+                _moves(m.Groups(2).Value.ToLower() & If(Value(move.Groups(1).Value).EndsWith("_log"), ".ldf", ".mdf")) = LocalPath(Value(move.Groups(2).Value))
             Next
             Backup(isBackup, m.Groups(2).Value, Value(m.Groups(3).Value))
             results.Add(New StatementResult)
@@ -298,7 +298,7 @@ Public Class SqlEngine
 
     Private Sub Backup(ByVal isBackup As Boolean, ByVal database As String, ByVal file As String)
         If Not DatabaseExists(database) OrElse database.Equals("master", StringComparison.OrdinalIgnoreCase) Then Throw New SqlError(911, String.Format("Database '{0}' does not exist.", database))
-        If Path.DirectorySeparatorChar = "/"c Then file = file.Replace("\"c, "/"c)
+        file = LocalPath(file)
         If isBackup Then
             IO.File.Delete(file)
             Using connection As New SqliteConnection("Data Source=" & DatabaseFile(database))
@@ -322,6 +322,11 @@ Public Class SqlEngine
         End If
     End Sub
 
+    ''' <summary>A path of the client, with Windows separators, as a path of this machine.</summary>
+    Private Shared Function LocalPath(ByVal file As String) As String
+        Return If(Path.DirectorySeparatorChar = "/"c, file.Replace("\"c, "/"c), file)
+    End Function
+
     ''' <summary>The text of a literal ('...' or N'...') or the value of a parameter.</summary>
     Private Function Value(ByVal token As String) As String
         If token.StartsWith("@") Then Return CStr(_parameters(token))
@@ -337,10 +342,9 @@ Public Class SqlEngine
         Dim file As String = DatabaseFile(database)
         Dim target As String = Nothing
         If _moves.TryGetValue(database.ToLower() & ".mdf", target) Then
-            If Path.DirectorySeparatorChar = "/"c Then target = target.Replace("\"c, "/"c)
             IO.File.Copy(file, target, True)
             Dim log As String = Nothing
-            If _moves.TryGetValue(database.ToLower() & ".ldf", log) Then IO.File.WriteAllBytes(If(Path.DirectorySeparatorChar = "/"c, log.Replace("\"c, "/"c), log), {})
+            If _moves.TryGetValue(database.ToLower() & ".ldf", log) Then IO.File.WriteAllBytes(log, {})
         End If
         IO.File.Delete(file)
     End Sub
