@@ -41,6 +41,11 @@ Namespace EngineeringTool
                 .BdeConnection = Server.ConnectionString("BDE")
                 .DataBaseBackupPath = Path.Combine(Folder, "Backup") & "/"
                 .EngineeringPath = Path.Combine(Folder, "Engineering") & "/"
+                .SystemLanguage0 = "de-DE"
+                .SystemLanguage1 = "en-US"
+                .SystemLanguage2 = "fr-FR"
+                .StartupLanguage = "de-DE"
+                .ProjectFileName = ""
             End With
             ApplicationSettings.Instance.Filename = Path.Combine(Folder, "ApplicationSettings.xml")
             ApplicationSettings.Instance.BasicSettings = New BasicSettings()
@@ -67,6 +72,8 @@ Namespace EngineeringTool
         Protected ReadOnly Messages As New List(Of String)
         Protected ReadOnly Logged As New List(Of String)
         Protected Answer As Func(Of String, DialogResult) = Function(text) DialogResult.Yes
+        ''' <summary>The folder the generators under test write into.</summary>
+        Protected ReadOnly Output As String = Path.Combine(Databases.Folder, "Output")
         Private ReadOnly Host As New Form With {.Width = 1000, .Height = 700}
         Private ReadOnly Boxes As Timer
 
@@ -79,6 +86,10 @@ Namespace EngineeringTool
             Host.Dispose()
             Databases.Dispose()
         End Sub
+
+        Protected Function Read(ByVal name As String) As String
+            Return IO.File.ReadAllText(Path.Combine(Output, name))
+        End Function
 
         Protected Function Show(Of T As EngineeringControlBase)(ByVal tool As T) As T
             tool.Dock = DockStyle.Fill

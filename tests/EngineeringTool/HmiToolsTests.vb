@@ -6,8 +6,6 @@ Namespace EngineeringTool
     Public Class HmiToolsTests
         Inherits EngineeringToolTestBase
 
-        Private ReadOnly Output As String = Path.Combine(Databases.Folder, "Output")
-
         Public Sub New()
             Databases.Server.Execute("BatchConfig",
                 "UPDATE BC_ACT SET TEXT_0 = 'Ventil ' || CODE, TEXT_1 = 'Valve ' || CODE, TEXT_2 = 'Vanne ' || CODE",
@@ -26,10 +24,6 @@ Namespace EngineeringTool
                 "UPDATE BC_ENUMS SET TEXT_1 = TEXT_0, TEXT_2 = TEXT_0",
                 "INSERT INTO BC_UNIT_CM (UNIT_PLC_NO, UNIT_NO, MOD_PLC_NO, MOD_NO, MOD_TYPE) VALUES (1, 1, 1, 1, 'AIN'), (1, 1, 1, 1, 'ACT')")
         End Sub
-
-        Private Function Read(ByVal name As String) As String
-            Return IO.File.ReadAllText(Path.Combine(Output, name))
-        End Function
 
         Private Function Cells(ByVal file As String, ByVal sheet As String) As String()
             Using book As New ExcelPackage(New FileInfo(Path.Combine(Output, file)))

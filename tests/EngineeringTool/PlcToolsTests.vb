@@ -6,8 +6,6 @@ Namespace EngineeringTool
     Public Class PlcToolsTests
         Inherits EngineeringToolTestBase
 
-        Private ReadOnly Output As String = Path.Combine(Databases.Folder, "Output")
-
         Public Sub New()
             Databases.Server.Execute("BatchConfig",
                 "UPDATE BC_ACT SET TEXT_0 = 'Ventil ' || CODE, IO_ADRESS = 'A ' || NO || '.0'",
@@ -25,10 +23,6 @@ Namespace EngineeringTool
             modules.CheckAllItems()
             folder.DirectoryName = New DirectoryInfo(Output & Path.DirectorySeparatorChar)
             Return tool
-        End Function
-
-        Private Function Read(ByVal name As String) As String
-            Return IO.File.ReadAllText(Path.Combine(Output, name))
         End Function
 
         ''' <summary>The lines of a source from the one that holds the text on, as many as asked for.</summary>
