@@ -53,7 +53,8 @@ Public Class EngineeringControlBase
 
     ''' <summary>
     ''' Handlers are attached before RunWorkerAsync so no early log message or completion is lost;
-    ''' ShowDialog then blocks until the dialog closes.
+    ''' the worker starts once the dialog is shown, so a question it asks shows over the dialog;
+    ''' ShowDialog blocks until the dialog closes.
     ''' </summary>
     Protected Sub BeginWork(ByVal Task As EngineeringToolTaskBase)
         RaiseEvent WorkStarted(Me, EventArgs.Empty)
@@ -61,7 +62,7 @@ Public Class EngineeringControlBase
         Dim Dlg As New BackgroudWorkerDialog(Task)
         AddHandler Task.RunWorkerCompleted, AddressOf OnWorker_WorkCompleted
         AddHandler Task.LogEvent, AddressOf OnLogEvent
-        Task.RunWorkerAsync()
+        AddHandler Dlg.Shown, Sub() Task.RunWorkerAsync()
         Dlg.ShowDialog()
     End Sub
     ''' <summary>

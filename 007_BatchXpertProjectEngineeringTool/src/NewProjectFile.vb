@@ -303,7 +303,7 @@ Public Class NewProjectFile
         ' ShowDialog blocks until the dialog closes. While it is open, the form cannot be changed
         ' as the worker reads it.
         Dim dlg As New BackgroudWorkerDialog(Me.BackgroundWorker1)
-        Me.BackgroundWorker1.RunWorkerAsync()
+        AddHandler dlg.Shown, Sub() Me.BackgroundWorker1.RunWorkerAsync()
         dlg.ShowDialog()
     End Sub
 
