@@ -10,7 +10,7 @@ Namespace EngineeringTool
             Databases.Server.Execute("BatchConfig",
                 "UPDATE BC_ACT SET TEXT_0 = 'Ventil ' || CODE, TEXT_1 = 'Valve ' || CODE, TEXT_2 = 'Vanne ' || CODE",
                 "UPDATE BC_DIN SET TEXT_0 = 'Sonde ' || CODE, TEXT_1 = 'Probe ' || CODE, TEXT_2 = 'Sonde ' || CODE",
-                "UPDATE BC_AIN SET TEXT_0 = CODE, TEXT_1 = CODE, TEXT_2 = CODE, BC_ENG_UNIT_TEXT = 'C'",
+                "UPDATE BC_AIN SET TEXT_0 = CODE, TEXT_1 = CODE, TEXT_2 = CODE, BC_ENG_UNIT_TEXT = '°C'",
                 "UPDATE BC_PID SET TEXT_0 = CODE, TEXT_1 = CODE, TEXT_2 = CODE, BC_ENG_UNIT_TEXT = 'C'",
                 "UPDATE BC_COUNTER SET TEXT_0 = CODE, TEXT_1 = CODE, TEXT_2 = CODE, BC_ENG_UNIT_TEXT = 'l'",
                 "UPDATE BC_MSG SET TEXT_0 = CODE, TEXT_1 = CODE, TEXT_2 = CODE",
@@ -22,6 +22,7 @@ Namespace EngineeringTool
                 "UPDATE BC_RECIPE_TEXT SET TEXT_1 = TEXT_0, TEXT_2 = TEXT_0",
                 "INSERT INTO BC_ENUMERATIONS (NO, TEXT_0, TEXT_1, TEXT_2) VALUES (1, 'Modus', 'Mode', 'Mode')",
                 "UPDATE BC_ENUMS SET TEXT_1 = TEXT_0, TEXT_2 = TEXT_0",
+                "INSERT INTO BC_PROPERTIES (BC_CLASS_NO, NO, TEXT_0) VALUES (3, 1, 'Volumen'), (3, 12, 'Druck')", "INSERT INTO BC_RECIPE_TEXT (NO, BC_AREA_NO, TEXT_0) VALUES (1, 2, 'Lager')",
                 "INSERT INTO BC_UNIT_CM (UNIT_PLC_NO, UNIT_NO, MOD_PLC_NO, MOD_NO, MOD_TYPE) VALUES (1, 1, 1, 1, 'AIN'), (1, 1, 1, 1, 'ACT')")
         End Sub
 
@@ -86,6 +87,9 @@ Namespace EngineeringTool
             Assert.Contains("[DRV]S7 TCP.Sta=PLCx2|Addr=DB2.DBX34.0", Read("PLC2_AlarmVariableLists.csv"))
             Assert.Contains("V201", Read("PLC2_TextLists.csv"))
             Assert.Contains("PLCx2_Unit003_Phases;|Gaeren|;|Gaeren|;|Gaeren|", Read("PLC2_Unit3_Phases.csv"))
+            Dim properties = Read("PLC2_Unit3_Properties.csv")
+            Assert.Contains("PLCx2_Unit003_Property01_Name;Volumen", properties)
+            Assert.Contains("PLCx2_Unit003_Property12_Name;Druck", properties)
         End Sub
 
         <Fact>
@@ -93,12 +97,18 @@ Namespace EngineeringTool
             Dim tool = Show(New GraphPic8.GraphPic8)
             tool.TrendPlcComboBox.SelectedIndex = 1
             tool.TrendControlModuleList.CheckAllItems()
-            tool.TextBoxOutputDir.Text = Output & "/"
+            For Each typed In {"/", Output & "/"}
+                tool.TextBoxOutputDir.Text = typed
+                tool.TrendTextBoxExistingConfigFile.Text = typed
+            Next
+            tool.TrendTextBoxExistingConfigFile.Text = ""
             tool.TrendButtonGenerate.PerformClick()
             Dim config As New DataSet
             config.ReadXml(Path.Combine(Output, "MRSConfig.xml"))
-            Assert.Equal({"PLC01_AIn0001.Val|TT101 TT101|C", "PLC01_PID0001.Out|TC101 TC101 Output|%", "PLC01_PID0001.Sp|TC101 TC101 Setpoint|C"},
+            Assert.Equal({"PLC01_AIn0001.Val|TT101 TT101|°C", "PLC01_PID0001.Out|TC101 TC101 Output|%", "PLC01_PID0001.Sp|TC101 TC101 Setpoint|C"},
                          config.Tables("MRSVariableConfig").Rows.Cast(Of DataRow).Select(Function(r) r("VarId") & "|" & r("Name") & "|" & r("VarUnit")).OrderBy(Function(v) v))
+            Dim analog = config.Tables("MRSVariableConfig").Select("VarId = 'PLC01_AIn0001.Val'").Single
+            Assert.Equal({"0", "105"}, {analog("MinDisplayValue").ToString, analog("MaxDisplayValue").ToString})
             Assert.True(IO.File.Exists(Path.Combine(Output, "Measure1", "PLC01_AIn0001.xml")))
             Assert.True(IO.File.Exists(Path.Combine(Output, "Measure1", "PLC01_Unit0001.xml")))
         End Sub

@@ -56,7 +56,7 @@ Namespace EngineeringTool
             Assert.Equal({"L     PEW 256 ;", "ITD   ;", "DTR   ;", "L     1.000000e+001 ;", "/R    ;", "T     DB23.DBD176 ;	// 1 TT101"}, LinesFrom(Read("PLC1 TransAIn.awl"), "PEW 256", 6))
 
             tool.ButtonGenAlarmGroups.PerformClick()
-            Assert.Equal({"Unit1 : STRUCT	// MashTun", "Act1 : BOOL ;", "DIn1 : BOOL ;", "END_STRUCT ;", "Unit2 : STRUCT	// Lauter1", "Act2 : BOOL ;", "END_STRUCT ;"}, LinesFrom(Read("PLC1 AlarmGroups.awl"), "Unit1", 7))
+            Assert.Equal({"Unit1 : STRUCT	// MashTun", "Act1 : BOOL ;", "DIn1 : BOOL ;", "END_STRUCT ;", "Unit2 : STRUCT	// Lauter1", "Act2 : BOOL ;", "END_STRUCT ;", "END_STRUCT ;", "BEGIN"}, LinesFrom(Read("PLC1 AlarmGroups.awl"), "Unit1", 9))
         End Sub
 
         <Fact>
@@ -71,7 +71,9 @@ Namespace EngineeringTool
             Assert.Equal({"{ S7_Optimized_Access := 'FALSE' }", "TITLE = 'Regulators'"}, LinesFrom(Read("PLC1 PID.awl"), "{ S7", 2))
             Assert.Equal({"PID1 : STRUCT	// 1 Maischetemperatur"}, LinesFrom(Read("PLC1 PID.awl"), "PID1 :", 1))
             Assert.Equal({"L     DB33.DBD164 ;", "RND   ;", "T     PAW 300 ;	// 1 TC101"}, LinesFrom(Read("PLC1 TransPID.awl"), "DB33.DBD164", 3))
-            Assert.Contains("Act2 : BOOL ;", Read("PLC1 AlarmGroups.awl"))
+            Assert.Equal({"Act2 : BOOL ;", "END_STRUCT ;", "END_STRUCT ;", "BEGIN"}, LinesFrom(Read("PLC1 AlarmGroups.awl"), "Act2 :", 4))
+            tool.ButtonCopyDefTemplates.PerformClick()
+            Assert.Equal(Directory.GetFiles(Path.Combine(Programs.OutputFolder("stubs/Sdk"), "Simatic TIA 1500 Templates")).Length, Directory.GetFiles(SimaticTia1500.SimaticTia1500TemplateBase.TemplatePath).Length)
 
             tool.PlcComboBox.SelectedIndex = 0
             IO.File.Delete(Path.Combine(Output, "PLC1 Symbolic.sdf"))
@@ -97,7 +99,6 @@ Namespace EngineeringTool
 
         <Fact>
         Public Sub CopiedTemplatesAreUsedBeforeTheBuiltInOnes()
-            SeldaRio.BatchXpert.Configuration.GeneralBatchXpertSettings.Instance.SDKPath = Programs.OutputFolder("stubs/Sdk") & "/"
             Dim tool = New SimaticV5.SimaticV5x
             Prepare(tool, tool.PlcComboBox, tool.ControlModuleList, tool.FileNameSelection)
             tool.ButtonCopyDefTemplates.PerformClick()

@@ -225,7 +225,7 @@ End Class
 Public Class Unit
     Inherits BatchConfigObject
 
-    Public Overrides ReadOnly Property Parent As Object
+    Public Shadows ReadOnly Property Parent As [Class]
         Get
             Dim cls = Read(Of [Class])(BatchConfig, Nothing, "BC_CLASSES", "NO = " & CInt(Data("BC_CLASS_NO")))(0)
             Dim area = Read(Of BatchArea)(BatchConfig, Nothing, "BC_AREAS", "NO = " & CInt(cls.Data("BC_AREA_NO")))(0)

@@ -119,7 +119,7 @@ Public Class GraphPic8
     Private Sub TextBoxOutputDir_TextChanged(sender As Object, e As EventArgs) Handles TextBoxOutputDir.TextChanged
         ' FileInfo.Directory is the parent of the typed path, so green means that parent exists.
         ' For "C:\Out\Trend" it tests "C:\Out", not the folder itself.
-        If TextBoxOutputDir.Text <> "" AndAlso New FileInfo(TextBoxOutputDir.Text).Directory.Exists Then
+        If TextBoxOutputDir.Text <> "" AndAlso New FileInfo(TextBoxOutputDir.Text).Directory?.Exists Then
             TextBoxOutputDir.BackColor = Color.LightGreen
         Else
             TextBoxOutputDir.BackColor = Color.Salmon
@@ -144,7 +144,7 @@ Public Class GraphPic8
     Private Sub TrendTextBoxExistingConfigFile_TextChanged(sender As Object, e As EventArgs) Handles TrendTextBoxExistingConfigFile.TextChanged
         If TrendTextBoxExistingConfigFile.Text = "" Then
             TrendTextBoxExistingConfigFile.BackColor = Color.WhiteSmoke
-        ElseIf New FileInfo(TrendTextBoxExistingConfigFile.Text).Directory.Exists Then
+        ElseIf New FileInfo(TrendTextBoxExistingConfigFile.Text).Directory?.Exists Then
             TrendTextBoxExistingConfigFile.BackColor = Color.LightGreen
         Else
             TrendTextBoxExistingConfigFile.BackColor = Color.Salmon
@@ -182,7 +182,7 @@ Public Class GraphPic8
     Private Sub TrendTextBoxUpdateTrendConfigFile_TextChanged(sender As Object, e As EventArgs)
         If TrendTextBoxExistingConfigFile.Text = "" Then
             TrendTextBoxExistingConfigFile.BackColor = Color.WhiteSmoke
-        ElseIf New FileInfo(TrendTextBoxExistingConfigFile.Text).Directory.Exists Then
+        ElseIf New FileInfo(TrendTextBoxExistingConfigFile.Text).Directory?.Exists Then
             TrendTextBoxExistingConfigFile.BackColor = Color.LightGreen
         Else
             TrendTextBoxExistingConfigFile.BackColor = Color.Salmon

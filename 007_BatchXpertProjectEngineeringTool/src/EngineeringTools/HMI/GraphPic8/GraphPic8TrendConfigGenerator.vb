@@ -215,6 +215,7 @@ Namespace EngineeringTools.HMI.GraphPic8
                             ' This must run after VarUnit is set, because the colour is chosen by
                             ' engineering unit.
                             SetDisplayColor(newRow)
+                            SetMinMax(newRow)
                         Else
                             ' VarUnit and DisplayColor keep whatever the row already held.
                             newRow.Item("Name") = strVarName

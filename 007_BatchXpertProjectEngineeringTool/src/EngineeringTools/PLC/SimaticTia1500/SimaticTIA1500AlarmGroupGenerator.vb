@@ -221,7 +221,7 @@ Public Class SimaticTIA1500AlarmGroupGenerator
             End If
         Next
 
-
+        If currentUnit IsNot Nothing Then OutString &= ProcessTemplate(UnitTemplate.Footer, currentUnit)
         OutString &= ProcessTemplate(DocTemplate.Footer, New GenericHeraderInfo)
 
         ' OutputPath is concatenated directly, so it must end with a separator. For example, PLCNo

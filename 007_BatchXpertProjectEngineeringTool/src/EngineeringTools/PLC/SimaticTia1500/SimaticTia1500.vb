@@ -221,7 +221,7 @@ Partial Public Class SimaticTia1500
 
     Private Sub ButtonCopyDefTemplates_Click(sender As System.Object, e As System.EventArgs) Handles ButtonCopyDefTemplates.Click
         Try
-            Dim TemplateDir As String = System.IO.Path.Combine(SeldaRio.BatchXpert.Environment.BxInstallation.GetBatchXpertSDKPath, "Simatic Tia 1500 Templates")
+            Dim TemplateDir As String = System.IO.Path.Combine(SeldaRio.BatchXpert.Environment.BxInstallation.GetBatchXpertSDKPath, "Simatic TIA 1500 Templates")
             ' The target template folder is created on demand, so copying works on a fresh
             ' installation.
             If Not System.IO.Directory.Exists(SimaticTia1500TemplateBase.TemplatePath) Then

@@ -77,6 +77,7 @@ Public Class SimaticV5xAlarmGroupGenerator
                 OutStream += ProcessTemplate(CurrentTemplate.Body, CurrentModule)
             End If
         Next
+        If CurrentUnit IsNot Nothing Then OutStream += ProcessTemplate(UnitTemplate.Footer, CurrentUnit)
         OutStream += ProcessTemplate(DocumentTemplate.Footer, New GenericHeraderInfo)
 
         Dim FilePath As String = OutputPath & $"PLC{ PLCNo} AlarmGroups.awl"
