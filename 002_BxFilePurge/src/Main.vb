@@ -119,7 +119,7 @@ Module Main
                 ' Shown in decimal megabytes, so a setting of 5,000,000,000 bytes prints as 5000.
                 WriteInfo(String.Format("Deleting Files to maintain {0} MBytes of free Space..", purger.MinFreeDiskspace / 1000000))
                 WriteInfo(String.Format("And maintains at least {0} % of free Space..", purger.MinFreeDiskspacePercentage))
-                WriteInfo(String.Format("Directory  : {0}", purger.FilePattern))
+                WriteInfo(String.Format("Directory  : {0}", purger.Directory))
                 Dim result As PurgeResult = purger.Execute()
                 WriteInfo("Deleted Files: " & result.DeletedFiles)
                 WriteInfo("Deleted Bytes: " & result.DeletedBytes)

@@ -17,7 +17,7 @@ Public Class OldFilePurgeAction
     Public Overrides Function Execute() As PurgeResult
         Log.Debug(String.Format("Start Purging for directory '{0}' and file-pattern '{1}'", Directory, FilePattern))
 
-        Dim filesToCheck As IEnumerable(Of FileInfo) = GetFiles()
+        Dim filesToCheck As IEnumerable(Of FileInfo) = GetFilesOldestFirst()
 
         Dim result As New PurgeResult
         Dim numFiles As Integer = filesToCheck.Count
@@ -30,8 +30,7 @@ Public Class OldFilePurgeAction
         ' For example, 10 files with MinFileCount 3 allow at most 7 deletions.
         Dim maxFilesToDelete As Integer = numFiles - MinFileCount
 
-        ' Files are checked in the order GetFiles returns them, not by age. When the limit is hit,
-        ' that order decides which old files survive.
+        ' Files are checked oldest first, so when the limit is hit the youngest files survive.
         For Each file In filesToCheck
             If result.DeletedFiles >= maxFilesToDelete Then Exit For
 

@@ -22,22 +22,22 @@ Public Class Main
     End Sub
 
     Private Function ValidateSettings() As Boolean
-        If FileNameSelectionTextBoxSql.FileName.Exists = False Then
+        If Not File.Exists(FileNameSelectionTextBoxSql.FileNameString) Then
             MsgBox("please select an valid SQL Installer Name")
             Return False
         End If
 
-        If FileNameSelectionTextBoxGP.FileName.Exists = False Then
+        If Not File.Exists(FileNameSelectionTextBoxGP.FileNameString) Then
             MsgBox("please select an valid GraphPic Installer Name")
             Return False
         End If
 
-        If FileNameSelectionTextBoxBx.FileName.Exists = False Then
+        If Not File.Exists(FileNameSelectionTextBoxBx.FileNameString) Then
             MsgBox("please select an valid BatchXpert Installer Name")
             Return False
         End If
 
-        If FileNameSelectionTextBoxPrj.FileName.Exists = False Then
+        If Not File.Exists(FileNameSelectionTextBoxPrj.FileNameString) Then
             MsgBox("please select an valid Project Backup Name")
             Return False
         End If

@@ -26,8 +26,8 @@ Namespace BxFilePurge
             Dim result = Programs.Run(Exe, "-filedate", "-Directory=" & Folder, "-MaxAge=150", "-MinFileCount=2")
             Assert.Equal(0, result.ExitCode)
             Assert.Contains("Deleted Files: 3", result.Output)
-            Assert.Equal(5 - 3, Remaining().Length)
-            Assert.Contains("b1.bak", Remaining())
+            ' The oldest go first: b2 is old enough too, but stays as one of the two kept.
+            Assert.Equal({"b1.bak", "b2.bak"}, Remaining())
         End Sub
 
         <Fact>
@@ -51,6 +51,7 @@ Namespace BxFilePurge
             ' No drive has this much free, so it deletes down to MinFileCount, oldest first.
             Dim result = Programs.Run(Exe, "-freespace", "-Directory=" & Folder, "-FilePattern=*.bak", "-MinFreeDiskspace=900000000000000000", "-MinFileCount=1")
             Assert.Equal(0, result.ExitCode)
+            Assert.Contains("Directory  : " & Folder, result.Output)
             Assert.Equal({"f1.bak"}, Remaining())
 
             Programs.Run(Exe, "-freespace", "-Directory=" & Folder, "-MinFreeDiskspace=0", "-MinFreeDiskspacePercentage=0", "-MinFileCount=0")

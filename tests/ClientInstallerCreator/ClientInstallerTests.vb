@@ -28,9 +28,10 @@ Namespace ClientInstallerCreator
         End Sub
 
         Private Sub Create()
+            Dim shown As Integer = Messages.Count
             Using timer = Programs.CloseMessageBoxes(Messages)
                 Window.ButtonCreate.PerformClick()
-                Programs.WaitFor(Function() Messages.Count > 0, 60)
+                Programs.WaitFor(Function() Messages.Count > shown, 60)
             End Using
         End Sub
 
@@ -38,6 +39,8 @@ Namespace ClientInstallerCreator
         Public Sub CreateInstallerBuildsOneExeHoldingTheFourFiles()
             Window.TextBoxProj.Text = "Plant A"
             Assert.Equal(Output, Window.FileNameSelectionTextBoxOut.FileNameString)
+            ' The boxes are bound to the settings that the program keeps for its next start.
+            Assert.Equal(Path.Combine(Folder, "sql.exe"), Client_Installer_Creator.My.MySettings.Default.SqlInstaller)
             Create()
             Assert.Equal({"Installer Created successfully"}, Messages)
             Dim installer As Byte() = IO.File.ReadAllBytes(Output)
@@ -48,9 +51,12 @@ Namespace ClientInstallerCreator
         <Fact>
         Public Sub MissingInputIsNamedAndNothingIsBuilt()
             Window.TextBoxProj.Text = "Plant A"
+            Window.FileNameSelectionTextBoxSql.FileNameString = ""
+            Create()
+            Window.FileNameSelectionTextBoxSql.FileNameString = Path.Combine(Folder, "sql.exe")
             IO.File.Delete(Path.Combine(Folder, "visxpert.exe"))
             Create()
-            Assert.Equal({"please select an valid GraphPic Installer Name"}, Messages)
+            Assert.Equal({"please select an valid SQL Installer Name", "please select an valid GraphPic Installer Name"}, Messages)
             Assert.False(IO.File.Exists(Output))
         End Sub
 

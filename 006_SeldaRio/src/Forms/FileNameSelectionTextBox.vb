@@ -7,7 +7,7 @@ Namespace Forms
 ''' </summary>
 Public Class FileNameSelectionTextBox
     Public Event FileNameChanged As EventHandler(Of EventArgs)
-    Public Event FileNameStringChanged As EventHandler(Of EventArgs)
+    Public Event FileNameStringChanged As EventHandler
 
     Public Enum EnumSelectionType
         FolderSelection
