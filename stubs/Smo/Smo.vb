@@ -3,6 +3,7 @@
 Imports System.Data.SqlClient
 Imports System.Globalization
 Imports System.Text
+Imports System.Text.RegularExpressions
 Imports Microsoft.SqlServer.Management.Common
 Imports Microsoft.SqlServer.Management.Sdk.Sfc
 
@@ -117,10 +118,13 @@ Namespace Microsoft.SqlServer.Management.Smo
         End Property
 
         Friend Overrides Function CreateScript(ByVal server As Server, ByVal options As ScriptingOptions) As String
-            Dim columns = server.Query("SELECT COLUMN_NAME, DATA_TYPE, CHARACTER_MAXIMUM_LENGTH, IS_NULLABLE FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_NAME = @name ORDER BY ORDINAL_POSITION", New SqlParameter("@name", Name))
-            Dim lines = columns.Select(Function(c) String.Format("[{0}] {1}{2} {3}", c(0), c(1),
-                                                                If(TypeOf c(2) Is DBNull, "", "(" & If(CInt(c(2)) < 0, "max", c(2).ToString()) & ")"),
-                                                                If(CStr(c(3)) = "NO", "NOT NULL", "NULL"))).ToList()
+            Dim columns = server.Query("SELECT COLUMN_NAME, DATA_TYPE, CHARACTER_MAXIMUM_LENGTH, IS_NULLABLE, NUMERIC_PRECISION, NUMERIC_SCALE, COLUMN_DEFAULT FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_NAME = @name ORDER BY ORDINAL_POSITION", New SqlParameter("@name", Name))
+            ' decimal and numeric take their precision and scale; with DriAllConstraints a column keeps its default.
+            Dim lines = columns.Select(Function(c) String.Format("[{0}] {1}{2} {3}{4}", c(0), c(1),
+                                                                If({"decimal", "numeric"}.Contains(CStr(c(1))) AndAlso TypeOf c(4) IsNot DBNull, "(" & c(4).ToString() & "," & c(5).ToString() & ")",
+                                                                   If(TypeOf c(2) Is DBNull, "", "(" & If(CInt(c(2)) < 0, "max", c(2).ToString()) & ")")),
+                                                                If(CStr(c(3)) = "NO", "NOT NULL", "NULL"),
+                                                                If(options.DriAllConstraints AndAlso TypeOf c(6) IsNot DBNull, " DEFAULT " & CStr(c(6)), ""))).ToList()
             If options.DriAllConstraints Then
                 Dim keys = server.Query("SELECT COLUMN_NAME FROM INFORMATION_SCHEMA.KEY_COLUMN_USAGE WHERE TABLE_NAME = @name ORDER BY ORDINAL_POSITION", New SqlParameter("@name", Name))
                 If keys.Count > 0 Then lines.Add(String.Format("CONSTRAINT [PK_{0}] PRIMARY KEY ({1})", Name, String.Join(", ", keys.Select(Function(k) "[" & CStr(k(0)) & "]"))))
@@ -210,11 +214,13 @@ Namespace Microsoft.SqlServer.Management.Smo
         ''' <summary>
         ''' The statements for the objects: with ScriptDrops their DROPs first (views before the
         ''' tables they read), then the CREATEs of the tables, their rows when ScriptData is set,
-        ''' and the CREATEs of the views and procedures.
+        ''' and the CREATEs of the views and procedures, with WithDependencies each after those that
+        ''' it reads.
         ''' </summary>
         Public Function EnumScript(ByVal urns() As Urn) As IEnumerable(Of String)
             Dim items = urns.Select(Function(u) _server.Objects(u.Value)).ToList()
             Dim tables = items.OfType(Of Table)().ToList()
+            If Options.WithDependencies Then items = tables.Cast(Of ScriptObject).Concat(ReferencedFirst(items.Where(Function(i) TypeOf i IsNot Table).ToList())).ToList()
             Dim scripts As New List(Of String)
             If Options.ScriptDrops Then
                 For Each item In items.AsEnumerable().Reverse()
@@ -225,6 +231,25 @@ Namespace Microsoft.SqlServer.Management.Smo
             If Options.ScriptData Then scripts.AddRange(tables.SelectMany(Function(t) t.DataScripts(_server)))
             scripts.AddRange(items.Where(Function(i) TypeOf i IsNot Table).Select(Function(i) i.CreateScript(_server, Options)))
             Return scripts
+        End Function
+
+        ''' <summary>
+        ''' The views and procedures, each after those of them whose names its definition holds.
+        ''' </summary>
+        Private Function ReferencedFirst(ByVal items As List(Of ScriptObject)) As List(Of ScriptObject)
+            Dim definitions = items.ToDictionary(Function(i) i, Function(i) i.CreateScript(_server, Options))
+            Dim ordered As New List(Of ScriptObject)
+            Dim seen As New HashSet(Of ScriptObject)
+            Dim visit As Action(Of ScriptObject) = Nothing
+            visit = Sub(item)
+                        If Not seen.Add(item) Then Exit Sub
+                        For Each other In items.Where(Function(o) o IsNot item AndAlso Regex.IsMatch(definitions(item), "\b" & Regex.Escape(o.Name) & "\b", RegexOptions.IgnoreCase))
+                            visit(other)
+                        Next
+                        ordered.Add(item)
+                    End Sub
+            items.ForEach(visit)
+            Return ordered
         End Function
     End Class
 

@@ -116,9 +116,14 @@ Public Class SqlEngine
         Next
         Run("CREATE TEMP VIEW information_schema_tables AS SELECT '" & CurrentDatabase & "' AS TABLE_CATALOG, 'dbo' AS TABLE_SCHEMA, name AS TABLE_NAME, CASE type WHEN 'view' THEN 'VIEW' ELSE 'BASE TABLE' END AS TABLE_TYPE FROM main.sqlite_master WHERE type IN ('table', 'view') AND name NOT LIKE 'sqlite_%'")
         Run("CREATE TEMP VIEW information_schema_views AS SELECT 'dbo' AS TABLE_SCHEMA, name AS TABLE_NAME, sql AS VIEW_DEFINITION FROM main.sqlite_master WHERE type = 'view'")
-        Run("CREATE TEMP VIEW information_schema_columns AS SELECT 'dbo' AS TABLE_SCHEMA, m.name AS TABLE_NAME, p.name AS COLUMN_NAME, p.cid + 1 AS ORDINAL_POSITION, p.dflt_value AS COLUMN_DEFAULT, " &
-            "CASE WHEN p.""notnull"" OR p.pk THEN 'NO' ELSE 'YES' END AS IS_NULLABLE, lower(trim(CASE WHEN instr(p.type, '(') > 0 THEN substr(p.type, 1, instr(p.type, '(') - 1) ELSE p.type END)) AS DATA_TYPE, " &
-            "CASE WHEN instr(p.type, '(') > 0 THEN CAST(substr(p.type, instr(p.type, '(') + 1) AS INTEGER) END AS CHARACTER_MAXIMUM_LENGTH FROM main.sqlite_master m JOIN pragma_table_info(m.name) p WHERE m.type = 'table' AND m.name NOT LIKE 'sqlite_%'")
+        ' As in SQL Server, a default stands in parentheses, and decimal and numeric columns have a precision and a
+        ' scale instead of a length.
+        Run("CREATE TEMP VIEW information_schema_columns AS SELECT 'dbo' AS TABLE_SCHEMA, t AS TABLE_NAME, name AS COLUMN_NAME, cid + 1 AS ORDINAL_POSITION, " &
+            "CASE WHEN dflt_value LIKE '(%)' THEN dflt_value ELSE '(' || dflt_value || ')' END AS COLUMN_DEFAULT, CASE WHEN ""notnull"" OR pk THEN 'NO' ELSE 'YES' END AS IS_NULLABLE, dt AS DATA_TYPE, " &
+            "CASE WHEN dt NOT IN ('decimal', 'numeric') THEN CAST(args AS INTEGER) END AS CHARACTER_MAXIMUM_LENGTH, CASE WHEN dt IN ('decimal', 'numeric') THEN CAST(args AS INTEGER) END AS NUMERIC_PRECISION, " &
+            "CASE WHEN dt IN ('decimal', 'numeric') THEN CAST(IFNULL(NULLIF(substr(args, instr(args, ',') + 1), args), 0) AS INTEGER) END AS NUMERIC_SCALE " &
+            "FROM (SELECT m.name AS t, p.*, lower(trim(CASE WHEN instr(p.type, '(') > 0 THEN substr(p.type, 1, instr(p.type, '(') - 1) ELSE p.type END)) AS dt, " &
+            "CASE WHEN instr(p.type, '(') > 0 THEN substr(p.type, instr(p.type, '(') + 1) END AS args FROM main.sqlite_master m JOIN pragma_table_info(m.name) p WHERE m.type = 'table' AND m.name NOT LIKE 'sqlite_%')")
         Run("CREATE TEMP VIEW information_schema_routines AS SELECT NULL AS ROUTINE_NAME, NULL AS ROUTINE_TYPE, NULL AS ROUTINE_DEFINITION WHERE 0")
         Run("CREATE TEMP VIEW information_schema_key_column_usage AS SELECT 'PK_' || m.name AS CONSTRAINT_NAME, 'dbo' AS TABLE_SCHEMA, m.name AS TABLE_NAME, p.name AS COLUMN_NAME, p.pk AS ORDINAL_POSITION FROM main.sqlite_master m JOIN pragma_table_info(m.name) p WHERE m.type = 'table' AND p.pk > 0")
     End Sub

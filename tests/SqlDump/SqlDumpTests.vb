@@ -9,11 +9,13 @@ Namespace SqlDump
         Public Sub New()
             Server.Execute("Shop",
                 "CREATE TABLE Customer (ID int NOT NULL PRIMARY KEY, NAME nvarchar(50) NULL, SINCE datetime NULL)",
-                "CREATE TABLE Orders (NO int NOT NULL PRIMARY KEY, CUSTOMER int NOT NULL, AMOUNT float NULL)",
+                "CREATE TABLE Orders (NO int NOT NULL PRIMARY KEY, CUSTOMER int NOT NULL, AMOUNT decimal(10,2) NULL, STATE int NOT NULL DEFAULT 1)",
                 "INSERT INTO Customer VALUES (1, N'O''Brien', '2026-01-02 03:04:05.000')",
                 "INSERT INTO Customer VALUES (2, N'Müller', NULL)",
-                "INSERT INTO Orders VALUES (10, 1, 12.5)",
-                "CREATE VIEW Big AS SELECT * FROM Orders WHERE AMOUNT > 10")
+                "INSERT INTO Orders (NO, CUSTOMER, AMOUNT) VALUES (10, 1, 12.5)",
+                "CREATE VIEW Big AS SELECT * FROM Orders WHERE AMOUNT > 10",
+                "CREATE VIEW ATop AS SELECT NO FROM ZBase",
+                "CREATE VIEW ZBase AS SELECT NO FROM Big")
         End Sub
 
         Private Function Dump(ByVal ParamArray options() As String) As (ExitCode As Integer, Output As String)
@@ -24,10 +26,16 @@ Namespace SqlDump
         Public Sub ScriptRecreatesTablesViewAndRowsInAnEmptyDatabase()
             Dim result = Dump()
             Assert.Equal(0, result.ExitCode)
+            Assert.True(IO.File.ReadAllText(Script).IndexOf("CREATE VIEW ZBase") < IO.File.ReadAllText(Script).IndexOf("CREATE VIEW ATop"))
             Dim batches = IO.File.ReadAllText(Script).Split({vbCrLf & "GO" & vbCrLf, vbLf & "GO" & vbLf}, StringSplitOptions.RemoveEmptyEntries)
             Server.Execute("Copy", batches)
             Assert.Equal({"1|O'Brien|01/02/2026 03:04:05", "2|Müller|"}, Server.Rows("Copy", "SELECT * FROM Customer ORDER BY ID"))
-            Assert.Equal({"10|1|12.5"}, Server.Rows("Copy", "SELECT * FROM Big"))
+            Assert.Equal({"10|1|12.5|1"}, Server.Rows("Copy", "SELECT * FROM Big"))
+            Assert.Equal({"10"}, Server.Rows("Copy", "SELECT * FROM ATop"))
+            Dim columns As String = "SELECT TABLE_NAME, COLUMN_NAME, DATA_TYPE, NUMERIC_PRECISION, NUMERIC_SCALE, COLUMN_DEFAULT FROM INFORMATION_SCHEMA.COLUMNS ORDER BY TABLE_NAME, ORDINAL_POSITION"
+            Assert.Equal(Server.Rows("Shop", columns), Server.Rows("Copy", columns))
+            Assert.Contains("Orders|AMOUNT|decimal|10|2|", Server.Rows("Copy", columns))
+            Assert.Contains("Orders|STATE|int|||(1)", Server.Rows("Copy", columns))
         End Sub
 
         <Fact>
