@@ -46,6 +46,8 @@ Namespace EngineeringTool
                 .SystemLanguage2 = "fr-FR"
                 .StartupLanguage = "de-DE"
                 .ProjectFileName = ""
+                .SDKPath = Programs.OutputFolder("stubs/Sdk") & "/"
+                .Filename = Path.Combine(Folder, "General.xml")
             End With
             ApplicationSettings.Instance.Filename = Path.Combine(Folder, "ApplicationSettings.xml")
             ApplicationSettings.Instance.BasicSettings = New BasicSettings()

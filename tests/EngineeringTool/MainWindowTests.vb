@@ -78,22 +78,26 @@ Namespace EngineeringTool
 
         <Fact>
         Public Sub AdditionalToolsStartsTheCompilerOfTheSdk()
-            GeneralBatchXpertSettings.Instance.SDKPath = Programs.OutputFolder("stubs/Sdk")
             Dim tool = Window.Tools.OfType(Of AdditionalTools).Single
             tool.ButtonSqlUpdateFileCompiler.PerformClick()
-            Dim started As Func(Of Process()) = Function() Process.GetProcesses.Where(Function(p) p.ProcessName.StartsWith("mono") AndAlso ReadCommandLine(p).Contains("DB Update File Compiler")).ToArray
-            Assert.True(Programs.WaitFor(Function() started().Length > 0))
-            For Each p In started()
-                p.Kill()
-            Next
+            ' The program that this test started: a child of this process.
+            Dim started As Func(Of Process) = Function() Process.GetProcesses.FirstOrDefault(Function(p) ParentId(p) = CStr(Process.GetCurrentProcess.Id) AndAlso ReadProc(p, "cmdline").Contains("DB Update File Compiler"))
+            Assert.True(Programs.WaitFor(Function() started() IsNot Nothing))
+            started().Kill()
         End Sub
 
-        Private Shared Function ReadCommandLine(ByVal p As Process) As String
+        Private Shared Function ReadProc(ByVal p As Process, ByVal file As String) As String
             Try
-                Return IO.File.ReadAllText("/proc/" & p.Id & "/cmdline")
+                Return IO.File.ReadAllText("/proc/" & p.Id & "/" & file)
             Catch ex As IOException
                 Return ""
             End Try
+        End Function
+
+        ''' <summary>The parent's id, which stands second after the ")" that ends the program's name.</summary>
+        Private Shared Function ParentId(ByVal p As Process) As String
+            Dim stat As String = ReadProc(p, "stat")
+            Return If(stat.Contains(")"), stat.Substring(stat.LastIndexOf(")"c) + 2).Split(" "c)(1), "")
         End Function
 
         <Fact>
