@@ -49,7 +49,7 @@ Public Class MainWindow
     ''' Shows a control alone in a window of its own.
     ''' </summary>
     Private Function ShowHosted(control As Control, title As String) As Form
-        Dim host As New Form With {.Text = title, .ClientSize = New Size(Math.Max(400, control.Width), Math.Max(300, control.Height))}
+        Dim host As New Form With {.Text = title, .ClientSize = New Size(Math.Max(400, Math.Max(control.Width, control.PreferredSize.Width)), Math.Max(300, control.Height))}
         control.Dock = DockStyle.Fill
         host.Controls.Add(control)
         host.Show(Me)
@@ -220,7 +220,7 @@ Public Class MainWindow
     Private Sub MenuExpander_Click(sender As Object, e As EventArgs) Handles MenuExpander.Click
         Dim panel As New Panel With {.Height = 220}
         Dim expander As New ButtonExpander With {.Dock = DockStyle.Fill, .ExpenderButtonText = "Tank details"}
-        expander.ExpanderControl.Controls.Add(New Label With {.Text = "Level 42 %, 21.5 °C", .Dock = DockStyle.Bottom})
+        expander.Controls.Add(New Label With {.Text = "Level 42 %, 21.5 °C", .Dock = DockStyle.Fill})
         Dim level As New TextBox With {.Dock = DockStyle.Bottom, .Text = "42"}
         Dim highlighter As New TextChangedColorHighlighter With {.Control = level, .HighlightColor = Color.Yellow}
         Dim strip As New ToolStrip With {.Dock = DockStyle.Bottom}
@@ -284,7 +284,10 @@ Public Class MainWindow
         Dim protocol As RtfBuilder = BatchProtocol()
         Dim file As String = IO.Path.Combine(IO.Path.GetTempPath(), "batch-4711.rtf")
         protocol.SaveFile(file)
-        ShowHosted(New RichTextBox With {.Rtf = protocol.ToString()}, MenuRtf.Text)
+        ' Mono's RichTextBox takes rich text only once it has a window.
+        Dim box As New RichTextBox
+        ShowHosted(box, MenuRtf.Text)
+        box.Rtf = protocol.ToString()
         LogView.LogMessage("Saved to " & file & ": " & RtfHelper.RTFtoText(IO.File.ReadAllText(file)).Trim())
     End Sub
 

@@ -51,6 +51,12 @@ Namespace Library
             Raise(tree, "OnMouseMove", New MouseEventArgs(MouseButtons.None, 0, first.X + 2, tree.Nodes(1).Bounds.Y + 2, 0))
             Raise(tree, "OnMouseLeave", EventArgs.Empty)
             Assert.Equal({"Mouse on Valve V-1", "Mouse off Valve V-1", "Mouse on Valve V-2", "Mouse off Valve V-2"}, LogEntries().Select(Function(m) m.Message))
+
+            ' A click goes to the node under the pointer, whichever node is selected.
+            Dim second As Rectangle = tree.Nodes(1).Bounds
+            Cursor.Position = tree.PointToScreen(New Point(second.X + 2, second.Y + 2))
+            Raise(tree, "OnClick", EventArgs.Empty)
+            Assert.Equal("Valve V-2 clicked", LogEntries().Last().Message)
         End Sub
 
         <Fact>

@@ -17,7 +17,7 @@ Namespace Library
             Dim product As String = Nothing
             Programs.CloseWhenShown(Of AboutDialog)(Sub(d) product = d.LabelProductName.Text)
             Window.MenuAbout.PerformClick()
-            Assert.False(String.IsNullOrEmpty(product))
+            Assert.Equal(GetType(AboutDialog).Assembly.GetCustomAttributes(GetType(Reflection.AssemblyProductAttribute), False).Cast(Of Reflection.AssemblyProductAttribute).Single.Product, product)
 
             Dim selected As Object = Nothing
             Programs.CloseWhenShown(Of PropertyGridDialog)(Sub(d) selected = d.PropertyGrid.SelectedObject)
@@ -26,8 +26,10 @@ Namespace Library
 
             Window.MenuReadOnlyGrid.PerformClick()
             Dim grid = Application.OpenForms.Cast(Of Form)().Last().Controls.OfType(Of ReadOnlyPropertyGrid)().Single()
-            Assert.True(grid.ReadOnly)
-            Assert.IsType(Of Example.MainWindow.PumpSettings)(grid.SelectedObject)
+            Dim flow As GridItem = grid.SelectedGridItem.Parent.GridItems.Cast(Of GridItem)().Single(Function(item) item.Label = "Flow")
+            ' The grid's own way in for a value typed into a row.
+            flow.GetType().GetMethod("SetValue", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.Instance).Invoke(flow, {"99", Nothing})
+            Assert.Equal(12.5, CType(grid.SelectedObject, Example.MainWindow.PumpSettings).Flow)
         End Sub
 
         <Fact>

@@ -112,15 +112,15 @@ Namespace Forms
 
         Protected Overrides Sub OnClick(ByVal e As System.EventArgs)
             MyBase.OnClick(e)
-            ' Click and DoubleClick carry no location, so they go to the selected node. With no
-            ' selection nothing is forwarded.
-            Dim mTreeNode As AdvancedTreeNode = TryCast(SelectedNode, AdvancedTreeNode)
+            ' Click and DoubleClick carry no location, so they go to the node under the pointer (Mono
+            ' raises them before the selection moves). Off the nodes nothing is forwarded.
+            Dim mTreeNode As AdvancedTreeNode = TryCast(GetNodeAt(PointToClient(MousePosition)), AdvancedTreeNode)
             If mTreeNode IsNot Nothing Then mTreeNode.OnClick(e)
         End Sub
 
         Protected Overrides Sub OnDoubleClick(ByVal e As System.EventArgs)
             MyBase.OnDoubleClick(e)
-            Dim mTreeNode As AdvancedTreeNode = TryCast(SelectedNode, AdvancedTreeNode)
+            Dim mTreeNode As AdvancedTreeNode = TryCast(GetNodeAt(PointToClient(MousePosition)), AdvancedTreeNode)
             If mTreeNode IsNot Nothing Then mTreeNode.OnDoubleClick(e)
         End Sub
 

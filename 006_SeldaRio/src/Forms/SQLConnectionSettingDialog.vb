@@ -27,9 +27,10 @@ Public Class SQLConnectionSettingDialog
         ButtonCancel.Text = "Cancel"
         ButtonCancel.DialogResult = DialogResult.Cancel
         buttons.Controls.AddRange({ButtonCancel, ButtonOK})
+        ' Sized before the docked control is added, which would shrink it to the window.
+        ClientSize = New Size(Selection.Width, Selection.Height + buttons.PreferredSize.Height)
         Controls.Add(Selection)
         Controls.Add(buttons)
-        ClientSize = New Size(Selection.Width, Selection.Height + buttons.PreferredSize.Height)
         AcceptButton = ButtonOK
         CancelButton = ButtonCancel
     End Sub

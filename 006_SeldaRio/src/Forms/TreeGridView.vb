@@ -36,6 +36,9 @@ Public Class TreeGridView
         ' The grid has no scroll bars of its own. It grows to fit its rows, and the user control's
         ' AutoScroll does the scrolling.
         Me.SubItems.AutoSize = True
+        ' The tree's own line height is too low for the grid to draw the text of its cells, so the
+        ' tree takes the grid's row height.
+        Me.RowHeight = Me.SubItems.RowTemplate.Height
 
     End Sub
 

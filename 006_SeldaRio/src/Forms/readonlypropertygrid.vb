@@ -36,6 +36,7 @@ Namespace Forms
             If (SelectedObject IsNot Nothing) AndAlso Not _refreshing Then
                 ' Attributes added later for the same object take precedence over earlier ones.
                 TypeDescriptor.AddAttributes(SelectedObject, New ReadOnlyAttribute(_readOnly))
+                TypeDescriptor.AddProvider(New ReadOnlyProvider(SelectedObject, Me), SelectedObject)
                 _refreshing = True
                 Try
                     Refresh()
@@ -44,5 +45,41 @@ Namespace Forms
                 End Try
             End If
         End Sub
+
+        ''' <summary>
+        ''' Mono's grid honours the ReadOnlyAttribute of each property, not that of the object: while
+        ''' the grid is ReadOnly, the object's properties are given read-only.
+        ''' </summary>
+        Private Class ReadOnlyProvider
+            Inherits TypeDescriptionProvider
+
+            Private ReadOnly _grid As ReadOnlyPropertyGrid
+
+            Public Sub New(ByVal instance As Object, ByVal grid As ReadOnlyPropertyGrid)
+                MyBase.New(TypeDescriptor.GetProvider(instance))
+                _grid = grid
+            End Sub
+
+            Public Overrides Function GetTypeDescriptor(ByVal objectType As Type, ByVal instance As Object) As ICustomTypeDescriptor
+                Return New Descriptor(MyBase.GetTypeDescriptor(objectType, instance), _grid)
+            End Function
+
+            Private Class Descriptor
+                Inherits CustomTypeDescriptor
+
+                Private ReadOnly _grid As ReadOnlyPropertyGrid
+
+                Public Sub New(ByVal parent As ICustomTypeDescriptor, ByVal grid As ReadOnlyPropertyGrid)
+                    MyBase.New(parent)
+                    _grid = grid
+                End Sub
+
+                Public Overrides Function GetProperties(ByVal attributes() As Attribute) As PropertyDescriptorCollection
+                    Dim properties = MyBase.GetProperties(attributes)
+                    If Not _grid.ReadOnly Then Return properties
+                    Return New PropertyDescriptorCollection(properties.Cast(Of PropertyDescriptor).Select(Function(p) TypeDescriptor.CreateProperty(p.ComponentType, p, ReadOnlyAttribute.Yes)).ToArray())
+                End Function
+            End Class
+        End Class
     End Class
 End Namespace
