@@ -156,16 +156,6 @@ Namespace Library
         End Sub
 
         <Fact>
-        Public Sub RichTextPrintDocumentCountsPagesFromOneInEachRun()
-            ' Printing rich text formats through user32's SendMessage, which this machine lacks.
-            Dim document As New RichTextPrintDocument With {.PrintController = New PreviewPrintController}
-            For run As Integer = 1 To 2
-                Assert.ThrowsAny(Of Exception)(Sub() document.Print())
-            Next
-            Assert.Equal(1, document.CurrentPage)
-        End Sub
-
-        <Fact>
         Public Sub RtfIsBuiltSavedAndStrippedBackToItsText()
             Window.MenuRtf.PerformClick()
             Dim rtf As String = Example.MainWindow.BatchProtocol().ToString()

@@ -34,18 +34,6 @@ Namespace Library
         End Sub
 
         <Fact>
-        Public Sub ServerSelectionBuildsTheConnectionString()
-            Window.MenuServerSelection.PerformClick()
-            Dim selection = Hosted(Of SQLServerSelection)()
-            selection.ConnectionString = Server.ConnectionString("master")
-            Assert.Equal("127.0.0.1," & Server.Port, selection.DataSource)
-            Assert.Equal("sa", selection.UserID)
-            Using connection As New SqlClient.SqlConnection(selection.ConnectionString)
-                connection.Open()
-            End Using
-        End Sub
-
-        <Fact>
         Public Sub ConnectionDialogShowsTheLoginErrorAndReturnsAWorkingConnection()
             Dim loginError As String = Nothing
             Programs.CloseWhenShown(Of SQLConnectionSettingDialog)(

@@ -30,7 +30,7 @@ Partial Class ProjectHandling
         '
         Me.Button1.Location = New System.Drawing.Point(183, 3)
         Me.Button1.Name = "Button1"
-        Me.Button1.Size = New System.Drawing.Size(144, 34)
+        Me.Button1.Size = New System.Drawing.Size(330, 30)
         Me.Button1.TabIndex = 1
         Me.Button1.Text = "Create new Project from Current local Installation"
         Me.ToolTip1.SetToolTip(Me.Button1, "Creates an new Project based on the current PC setup, this is intended for legac" &
@@ -39,9 +39,9 @@ Partial Class ProjectHandling
         '
         'ButtonCreateProjectFromBak
         '
-        Me.ButtonCreateProjectFromBak.Location = New System.Drawing.Point(183, 43)
+        Me.ButtonCreateProjectFromBak.Location = New System.Drawing.Point(183, 36)
         Me.ButtonCreateProjectFromBak.Name = "ButtonCreateProjectFromBak"
-        Me.ButtonCreateProjectFromBak.Size = New System.Drawing.Size(144, 20)
+        Me.ButtonCreateProjectFromBak.Size = New System.Drawing.Size(330, 27)
         Me.ButtonCreateProjectFromBak.TabIndex = 2
         Me.ButtonCreateProjectFromBak.Text = "Create from Backup file"
         Me.ToolTip1.SetToolTip(Me.ButtonCreateProjectFromBak, "If you have an Backup file, you can create an new Project from that. ")

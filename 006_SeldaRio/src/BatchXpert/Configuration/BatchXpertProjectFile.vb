@@ -13,7 +13,6 @@ Public Class BatchXpertProjectFile
     <Category("Languages")> Public Property SystemLanguage1 As String = "en-US"
     <Category("Languages")> Public Property SystemLanguage2 As String = "fr-FR"
     <Category("Paths")> Public Property VisuDirectory As String = "Visu"
-    <Category("Paths")> Public Property DataDirectory As String = "Data"
 
     ''' <summary>The file this project was loaded from or saved to.</summary>
     <XmlIgnore, Browsable(False)>

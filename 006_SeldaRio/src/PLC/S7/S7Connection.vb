@@ -15,17 +15,6 @@ Public Class S7Connection
     Public Property Settings As New S7ConnectionSettings
 
     ''' <summary>
-    ''' The PDU size the PLC agreed to; 0 while not connected.
-    ''' </summary>
-    Public ReadOnly Property PduSize As Integer
-
-    Public ReadOnly Property IsConnected As Boolean
-        Get
-            Return _client IsNot Nothing AndAlso _client.Connected
-        End Get
-    End Property
-
-    ''' <summary>
     ''' Connects and sets up the communication; throws when the PLC cannot be reached or refuses.
     ''' </summary>
     Public Sub Connect()
@@ -57,13 +46,11 @@ Public Class S7Connection
         If answer.Length < 23 OrElse answer(3) <> &H32 OrElse answer(4) <> 3 OrElse answer(13) <> 0 OrElse answer(14) <> 0 Then
             Throw New IOException("The PLC refused the S7 communication setup.")
         End If
-        _PduSize = answer(21) * 256 + answer(22)
     End Sub
 
     Public Sub Disconnect()
         If _client IsNot Nothing Then _client.Close()
         _client = Nothing
-        _PduSize = 0
     End Sub
 
     ''' <summary>

@@ -103,4 +103,16 @@ Public Class SimaticTIA1200
 
 End Class
 
+Public Class SimaticTIA1200Settings
+    Inherits Component
+
+#Region "Properties"
+    ''' <summary>
+    ''' Groups this entry under one heading in the property grid.
+    ''' </summary>
+    <Category("Simatic TIA Portal")>
+    Public Property SymbolicSettings As New SimaticTIASymbolicSettings
+#End Region
+
+End Class
 End Namespace

@@ -280,4 +280,18 @@ Public Class SimaticTIASymbolicGenerator
 End Class
 
 
+<ComponentModel.TypeConverter(GetType(System.ComponentModel.ExpandableObjectConverter))>
+Public Class SimaticTIASymbolicSettings
+    ''' <summary>
+    ''' Off by default, so actuators produce only their output tag.
+    ''' </summary>
+    Public Property GenerateActFeedbacks As Boolean = False
+    ''' <summary>
+    ''' Returns an empty string so the expandable property shows no type name as its value text.
+    ''' </summary>
+    Public Overrides Function ToString() As String
+        Return ""
+    End Function
+End Class
+
 End Namespace
