@@ -122,7 +122,10 @@ Public Class NotifyingBackgroundWorker
     End Sub
 
     Private Sub ShowDialogForm()
-        If Me._form Is Nothing Then Me._form = New NotifyingBackgroudWorkerDialog(True)
+        ' Each run gets a new dialog: under Mono a closed one still belongs to the thread of its old
+        ' window, and progress reported before its new window exists cannot be invoked on it.
+        Me._form?.Dispose()
+        Me._form = New NotifyingBackgroudWorkerDialog(True)
         If Me._form.InvokeRequired Then
             Me._form.Invoke(New MethodInvoker(AddressOf ShowDialogForm))
         Else
