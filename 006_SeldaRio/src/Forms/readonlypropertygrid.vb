@@ -25,6 +25,8 @@ Namespace Forms
         ''' read-only state.
         ''' </summary>
         Protected Overrides Sub OnSelectedObjectsChanged(ByVal e As EventArgs)
+            ' Once for each object selected; the provider follows ReadOnly as it changes.
+            If SelectedObject IsNot Nothing AndAlso Not _refreshing Then TypeDescriptor.AddProvider(New ReadOnlyProvider(SelectedObject, Me), SelectedObject)
             SetObjectAsReadOnly(SelectedObject, _readOnly)
             MyBase.OnSelectedObjectsChanged(e)
 
@@ -36,7 +38,6 @@ Namespace Forms
             If (SelectedObject IsNot Nothing) AndAlso Not _refreshing Then
                 ' Attributes added later for the same object take precedence over earlier ones.
                 TypeDescriptor.AddAttributes(SelectedObject, New ReadOnlyAttribute(_readOnly))
-                TypeDescriptor.AddProvider(New ReadOnlyProvider(SelectedObject, Me), SelectedObject)
                 _refreshing = True
                 Try
                     Refresh()
