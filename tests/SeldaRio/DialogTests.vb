@@ -10,6 +10,11 @@ Namespace Library
             Programs.CloseWhenShown(Of ExceptionDialog)(Sub(d) shown = d.labelMessage.Text)
             Window.MenuException.PerformClick()
             Assert.Equal("The made-up valve V-12 did not open.", shown)
+
+            ' The unhandled-error handlers pass the exception alone: the dialog keeps its own sentence.
+            Programs.CloseWhenShown(Of UnhandledExceptionDialog)(Sub(d) shown = d.labelMessage.Text)
+            Call New UnhandledExceptionDialog().ShowDialog(New InvalidOperationException("The made-up agitator M-3 stopped."))
+            Assert.Equal("An unexpected error occurred and the program will close.", shown)
         End Sub
 
         <Fact>
