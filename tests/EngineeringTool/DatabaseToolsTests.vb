@@ -67,6 +67,8 @@ Namespace EngineeringTool
         Public Sub TraceTestDataOfASecondRunDoesNotCollide()
             Dim tool = Show(New DatabaseOperations)
             Programs.CloseWhenShown(Of BatchTraceTestDataGenerator)(Sub(d)
+                                                                          d.NumericUpDownInbound.Value = 3
+                                                                          d.NumericUpDownOutBound.Value = 2
                                                                           d.ButtonCreateTestData.PerformClick()
                                                                           d.ButtonCreateTestData.PerformClick()
                                                                       End Sub)
@@ -74,7 +76,7 @@ Namespace EngineeringTool
             Assert.Empty(Messages)
             Assert.Equal({"10|10|1|10"}, Databases.Rows("BDE", "SELECT COUNT(*), COUNT(DISTINCT PRID), MIN(PRID), MAX(PRID) FROM BDE_CHARGE"))
             Assert.Equal({"0"}, Databases.Rows("BDE", "SELECT COUNT(*) FROM BDE_BATCH_TRANSFER WHERE TIME_ID_START IS NULL OR TIME_ID_END <= TIME_ID_START"))
-            Assert.True(CInt(Databases.Rows("BDE", "SELECT COUNT(*) FROM BDE_BATCH_TRANSFER")(0)) >= 2 * 22)
+            Assert.Equal({"1|6", "3|4"}, Databases.Rows("BDE", "SELECT TRANSFER_TYPE, COUNT(*) FROM BDE_BATCH_TRANSFER WHERE TRANSFER_TYPE <> 2 GROUP BY TRANSFER_TYPE ORDER BY TRANSFER_TYPE"))
         End Sub
 
         <Fact>

@@ -213,15 +213,13 @@ Public Class BatchTraceTestDataBuilder
                     InsertTransfer(Ids(ia), Ids(ib), 2)
                 End If
             Next
-            ' 0 To N runs N+1 times, e.g. 3 gives four inbound transfers. Ids must not be empty
-            ' here.
-            For i = 0 To InBoundConnections
+            ' Ids must not be empty here.
+            For i = 1 To InBoundConnections
                 Dim ia = Rnd.Next(Ids.Count)
                 InsertTransfer(0, Ids(ia), 1)
             Next
-            ' As above, this writes OutBoundConnections + 1 transfers, and the same batch may be
-            ' picked more than once.
-            For i = 0 To OutBoundConnections
+            ' The same batch may be picked more than once.
+            For i = 1 To OutBoundConnections
                 Dim ia = Rnd.Next(Ids.Count)
                 InsertTransfer(Ids(ia), 0, 3)
             Next
