@@ -9,13 +9,17 @@ Namespace Library
         Implements IDisposable
 
         Private ReadOnly Folder As String = Programs.CopyProgram("006_SeldaRio/example")
-        Private ReadOnly Example As Process
+        Private Example As Process
+        ''' <summary>
+        ''' The example's main window: windows of the same title that the test host's own tests left
+        ''' open are not it.
+        ''' </summary>
+        Private ReadOnly MainWindow As String
 
         Public Sub New()
             Dim info As New ProcessStartInfo("mono", """" & Path.Combine(Folder, "Example.exe") & """") With {.UseShellExecute = False, .WorkingDirectory = Folder}
             info.EnvironmentVariables("MONO_IOMAP") = "all"
-            Example = Process.Start(info)
-            XDoTool("search --sync --name ""SeldaRio example"" windowfocus --sync")
+            MainWindow = NewWindow("SeldaRio example", Sub() Example = Process.Start(info))
         End Sub
 
         Private Shared Function XDoTool(ByVal arguments As String) As String
@@ -27,20 +31,32 @@ Namespace Library
             End Using
         End Function
 
+        Private Shared Function Windows(ByVal search As String) As String()
+            Return XDoTool("search " & search).Split({vbLf}, StringSplitOptions.RemoveEmptyEntries)
+        End Function
+
         ''' <summary>
-        ''' Sends the keys to the main window, again while the window they open does not show up, and
-        ''' returns that window's id.
+        ''' Does what opens a window of the title and returns the id of the one that shows up, one that
+        ''' was not there before, or "" when none shows up.
         ''' </summary>
-        Private Shared Function OpenWindow(ByVal keys As String, ByVal title As String) As String
-            Dim window As String = ""
-            For attempt As Integer = 1 To 5
-                XDoTool("search --name ""SeldaRio example"" windowfocus --sync key " & keys)
-                If Programs.WaitFor(Function()
-                                        window = XDoTool("search --name """ & title & """").Trim()
-                                        Return window <> ""
-                                    End Function, 4) Then Exit For
-            Next
-            Return window.Split({vbLf}, StringSplitOptions.None)(0)
+        Private Shared Function NewWindow(ByVal title As String, ByVal open As Action) As String
+            Dim before As String() = Windows("--name """ & title & """")
+            Dim window As String = Nothing
+            open()
+            Programs.WaitFor(Function()
+                                 window = Windows("--onlyvisible --name """ & title & """").FirstOrDefault(Function(w) Not before.Contains(w))
+                                 Return window IsNot Nothing
+                             End Function, 20)
+            Return If(window, "")
+        End Function
+
+        ''' <summary>
+        ''' Moves the pointer to the main window's lower right corner, where no menu drops down (under
+        ''' Mono a drop-down opened under the pointer starts at the item there), sends the keys to the
+        ''' main window and returns the id of the window they open.
+        ''' </summary>
+        Private Function OpenWindow(ByVal keys As String, ByVal title As String) As String
+            Return NewWindow(title, Sub() XDoTool(String.Format("mousemove --window {0} 780 480 windowfocus --sync {0} key {1}", MainWindow, keys)))
         End Function
 
         Private Shared Function Geometry(ByVal window As String) As Dictionary(Of String, Integer)
@@ -53,7 +69,7 @@ Namespace Library
         ''' its centre in the designer's coordinates (the window is scaled to the display's font).
         ''' </summary>
         Private Sub ClickExtendedDialogButton(ByVal x As Integer, ByVal y As Integer)
-            Dim geometry = ExampleProcessTests.Geometry(OpenWindow("alt+d Down Return", "InvalidOperationException"))
+            Dim geometry = ExampleProcessTests.Geometry(OpenWindow("alt+d Down Return", "^Example: InvalidOperationException$"))
             Dim scale As Double = geometry("WIDTH") / 377
             XDoTool(String.Format("mousemove {0} {1} click 1", geometry("X") + CInt(x * scale), geometry("Y") + CInt(y * scale)))
         End Sub
@@ -91,7 +107,7 @@ Namespace Library
 
         <Fact>
         Public Sub UnhandledErrorShowsTheDialogAndEndsTheProgram()
-            XDoTool("windowfocus --sync " & OpenWindow("alt+d Down Down Return", "InvalidOperationException") & " key Return")
+            XDoTool("windowfocus --sync " & OpenWindow("alt+d Down Down Return", "^Example: InvalidOperationException$") & " key Return")
             Assert.True(Example.WaitForExit(20000))
             Assert.Equal(255, Example.ExitCode)
         End Sub
@@ -109,9 +125,9 @@ Namespace Library
         Public Sub SwitchingTheCultureReappliesTheWindowsResources()
             Dim dialog As String = OpenWindow("alt+c Return", "Language")
             PickCulture(dialog, "End")
-            Assert.True(Programs.WaitFor(Function() XDoTool("search --name ""SeldaRio-Beispiel""").Trim() <> "", 10))
+            Assert.True(Programs.WaitFor(Function() XDoTool("getwindowname " & MainWindow).Trim() = "SeldaRio-Beispiel", 10))
             PickCulture(dialog, "Home")
-            Assert.True(Programs.WaitFor(Function() XDoTool("search --name ""SeldaRio example""").Trim() <> "", 10))
+            Assert.True(Programs.WaitFor(Function() XDoTool("getwindowname " & MainWindow).Trim() = "SeldaRio example", 10))
         End Sub
 
         Public Sub Dispose() Implements IDisposable.Dispose
