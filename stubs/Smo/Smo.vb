@@ -220,7 +220,12 @@ Namespace Microsoft.SqlServer.Management.Smo
         Public Function EnumScript(ByVal urns() As Urn) As IEnumerable(Of String)
             Dim items = urns.Select(Function(u) _server.Objects(u.Value)).ToList()
             Dim tables = items.OfType(Of Table)().ToList()
-            If Options.WithDependencies Then items = tables.Cast(Of ScriptObject).Concat(ReferencedFirst(items.Where(Function(i) TypeOf i IsNot Table).ToList())).ToList()
+            Dim others = items.Where(Function(i) TypeOf i IsNot Table).ToList()
+            Dim creates = others.ToDictionary(Function(i) i, Function(i) i.CreateScript(_server, Options))
+            If Options.WithDependencies Then
+                others = ReferencedFirst(others, creates)
+                items = tables.Cast(Of ScriptObject).Concat(others).ToList()
+            End If
             Dim scripts As New List(Of String)
             If Options.ScriptDrops Then
                 For Each item In items.AsEnumerable().Reverse()
@@ -229,15 +234,14 @@ Namespace Microsoft.SqlServer.Management.Smo
             End If
             scripts.AddRange(tables.Select(Function(t) t.CreateScript(_server, Options)))
             If Options.ScriptData Then scripts.AddRange(tables.SelectMany(Function(t) t.DataScripts(_server)))
-            scripts.AddRange(items.Where(Function(i) TypeOf i IsNot Table).Select(Function(i) i.CreateScript(_server, Options)))
+            scripts.AddRange(others.Select(Function(i) creates(i)))
             Return scripts
         End Function
 
         ''' <summary>
         ''' The views and procedures, each after those of them whose names its definition holds.
         ''' </summary>
-        Private Function ReferencedFirst(ByVal items As List(Of ScriptObject)) As List(Of ScriptObject)
-            Dim definitions = items.ToDictionary(Function(i) i, Function(i) i.CreateScript(_server, Options))
+        Private Function ReferencedFirst(ByVal items As List(Of ScriptObject), ByVal definitions As Dictionary(Of ScriptObject, String)) As List(Of ScriptObject)
             Dim ordered As New List(Of ScriptObject)
             Dim seen As New HashSet(Of ScriptObject)
             Dim visit As Action(Of ScriptObject) = Nothing

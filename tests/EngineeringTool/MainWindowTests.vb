@@ -81,7 +81,8 @@ Namespace EngineeringTool
             Dim tool = Window.Tools.OfType(Of AdditionalTools).Single
             tool.ButtonSqlUpdateFileCompiler.PerformClick()
             ' The program that this test started: a child of this process.
-            Dim started As Func(Of Process) = Function() Process.GetProcesses.FirstOrDefault(Function(p) ParentId(p) = CStr(Process.GetCurrentProcess.Id) AndAlso ReadProc(p, "cmdline").Contains("DB Update File Compiler"))
+            Dim self As String = CStr(Process.GetCurrentProcess.Id)
+            Dim started As Func(Of Process) = Function() Process.GetProcesses.FirstOrDefault(Function(p) ParentId(p) = self AndAlso ReadProc(p, "cmdline").Contains("DB Update File Compiler"))
             Assert.True(Programs.WaitFor(Function() started() IsNot Nothing))
             started().Kill()
         End Sub
