@@ -42,7 +42,7 @@ Public Class LogItem
     Public Overridable Function CanParse(line As String) As Boolean
         ' Only the field count is checked here. The level, the IDs and the colon are not
         ' validated, so Parse can still throw.
-        If line.Split(ControlChars.Tab).Length < 6 Then
+        If line.Split(ControlChars.Tab).Length < 7 Then
             Return False
         Else
             Return True
