@@ -31,15 +31,15 @@ Public Class LogView
     Private Sub RefreshView()
         Try
 
+            ' The old watcher is dropped first, because StartMonitoring keeps an existing one and
+            ' would go on watching the previous folder.
+            stopMonitoring()
             TreeViewLogFiles.Nodes.Clear()
             For Each fileInfo As IO.FileInfo In FileNameSelectionTextBox.DirectoryName.GetFiles("*.log")
                 AddNewLogFile(fileInfo)
             Next
 
-            ' The old watcher is dropped first, because StartMonitoring keeps an existing one and
-            ' would go on watching the previous folder.
-            stopMonitoring()
-            StartMonitoring()
+            If LogFileView.MonitorFile Then StartMonitoring()
 
 
         Catch ex As IO.DirectoryNotFoundException
