@@ -113,10 +113,10 @@ Public Class Main
                 fs.Write(My.Resources.Nsis, 0, My.Resources.Nsis.Length)
             End Using
 
-            Dim zip As New ZipFile(fi.FullName)
+            Using zip As New ZipFile(fi.FullName)
 
-            zip.ExtractAll(di.FullName, ExtractExistingFileAction.OverwriteSilently)
-            zip.Dispose()
+                zip.ExtractAll(di.FullName, ExtractExistingFileAction.OverwriteSilently)
+            End Using
 
             Return di.FullName
 
@@ -148,10 +148,10 @@ Public Class Main
                 fs.Write(My.Resources.InstallerScript, 0, My.Resources.InstallerScript.Length)
             End Using
 
-            Dim zip As New ZipFile(fi.FullName)
+            Using zip As New ZipFile(fi.FullName)
 
-            zip.ExtractAll(di.FullName)
-            zip.Dispose()
+                zip.ExtractAll(di.FullName)
+            End Using
 
             Return di.FullName
         Finally
@@ -173,21 +173,24 @@ Public Class Main
 
         ' Every token includes its closing ">", so "<SqlInstaller>" never matches inside
         ' "<SqlInstallerName>". The order of these replacements therefore does not matter.
-        Script = Script.Replace("<ResourcesDir>", ReplaceScript)
-        Script = Script.Replace("<ProjectName>", TextBoxProj.Text)
-        Script = Script.Replace("<SqlInstaller>", FileNameSelectionTextBoxSql.FileName.FullName)
-        Script = Script.Replace("<GraphPicInstaller>", FileNameSelectionTextBoxGP.FileName.FullName)
-        Script = Script.Replace("<BatchXpertInstaller>", FileNameSelectionTextBoxBx.FileName.FullName)
-        Script = Script.Replace("<ProjectFile>", FileNameSelectionTextBoxPrj.FileName.FullName)
-        Script = Script.Replace("<SqlInstallerName>", FileNameSelectionTextBoxSql.FileName.Name)
-        Script = Script.Replace("<GraphPicInstallerName>", FileNameSelectionTextBoxGP.FileName.Name)
-        Script = Script.Replace("<BatchXpertInstallerName>", FileNameSelectionTextBoxBx.FileName.Name)
-        Script = Script.Replace("<ProjectFileName>", FileNameSelectionTextBoxPrj.FileName.Name)
-        Script = Script.Replace("<OutputFileName>", FileNameSelectionTextBoxOut.FileName.FullName)
+        Me.Invoke(New Windows.Forms.MethodInvoker(
+            Sub()
+                Script = Script.Replace("<ResourcesDir>", ReplaceScript)
+                Script = Script.Replace("<ProjectName>", TextBoxProj.Text)
+                Script = Script.Replace("<SqlInstaller>", FileNameSelectionTextBoxSql.FileName.FullName)
+                Script = Script.Replace("<GraphPicInstaller>", FileNameSelectionTextBoxGP.FileName.FullName)
+                Script = Script.Replace("<BatchXpertInstaller>", FileNameSelectionTextBoxBx.FileName.FullName)
+                Script = Script.Replace("<ProjectFile>", FileNameSelectionTextBoxPrj.FileName.FullName)
+                Script = Script.Replace("<SqlInstallerName>", FileNameSelectionTextBoxSql.FileName.Name)
+                Script = Script.Replace("<GraphPicInstallerName>", FileNameSelectionTextBoxGP.FileName.Name)
+                Script = Script.Replace("<BatchXpertInstallerName>", FileNameSelectionTextBoxBx.FileName.Name)
+                Script = Script.Replace("<ProjectFileName>", FileNameSelectionTextBoxPrj.FileName.Name)
+                Script = Script.Replace("<OutputFileName>", FileNameSelectionTextBoxOut.FileName.FullName)
+            End Sub))
 
-        ' With ASCII encoding, any non-ASCII character in the project name or a path is written as
-        ' "?".
-        FileIO.FileSystem.WriteAllText(InstallerScriptFileName, Script, False, System.Text.Encoding.ASCII)
+        ' The script is written in the system ANSI code page, so only characters outside that code
+        ' page are written as "?".
+        FileIO.FileSystem.WriteAllText(InstallerScriptFileName, Script, False, System.Text.Encoding.Default)
         Return InstallerScriptFileName
     End Function
 
@@ -201,18 +204,19 @@ Public Class Main
         oInfo.CreateNoWindow = True
         oInfo.RedirectStandardOutput = True
 
-        Dim oProcess As Process = Process.Start(oInfo)
-        ' Standard output is read to the end before WaitForExit. Waiting first could stall
-        ' makensis once the redirected pipe buffer fills.
-        Dim sOut As String = oProcess.StandardOutput.ReadToEnd()
+        Using oProcess As Process = Process.Start(oInfo)
+            ' Standard output is read to the end before WaitForExit. Waiting first could stall
+            ' makensis once the redirected pipe buffer fills.
+            Dim sOut As String = oProcess.StandardOutput.ReadToEnd()
 
-        oProcess.WaitForExit()
+            oProcess.WaitForExit()
 
-        ' A non-zero exit code is turned into an exception carrying the compiler output. The
-        ' caller catches it and shows it as the error message.
-        If oProcess.ExitCode <> 0 Then
-            Throw New Exception("the creation of the Installer failed!" & vbCrLf & vbCrLf & "The error code was: " & oProcess.ExitCode & vbCrLf & vbCrLf & "The Error from Nsis was: " & sOut)
-        End If
+            ' A non-zero exit code is turned into an exception carrying the compiler output. The
+            ' caller catches it and shows it as the error message.
+            If oProcess.ExitCode <> 0 Then
+                Throw New Exception("the creation of the Installer failed!" & vbCrLf & vbCrLf & "The error code was: " & oProcess.ExitCode & vbCrLf & vbCrLf & "The Error from Nsis was: " & sOut)
+            End If
+        End Using
     End Sub
 
     Private Sub BackgroundWorkerCreate_RunWorkerCompleted(sender As Object, e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles BackgroundWorkerCreate.RunWorkerCompleted

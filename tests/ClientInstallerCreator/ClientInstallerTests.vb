@@ -49,6 +49,14 @@ Namespace ClientInstallerCreator
         End Sub
 
         <Fact>
+        Public Sub AProjectNameWithAnUmlautNamesTheInstaller()
+            Window.TextBoxProj.Text = "Anlage Süd"
+            Create()
+            Assert.Equal({"Installer Created successfully"}, Messages)
+            Assert.True(IO.File.Exists(Path.Combine(Folder, "Anlage Süd Client Installer.exe")))
+        End Sub
+
+        <Fact>
         Public Sub MissingInputIsNamedAndNothingIsBuilt()
             Window.TextBoxProj.Text = "Plant A"
             Window.FileNameSelectionTextBoxSql.FileNameString = ""
