@@ -31,8 +31,9 @@ Public Class S7Tester
     End Sub
 
     Protected Overrides Sub OnSettingsClick()
-        Dim d As New Forms.PropertyGridDialog(PLC.Settings)
-        d.ShowDialog()
+        Using d As New Forms.PropertyGridDialog(PLC.Settings)
+            d.ShowDialog()
+        End Using
         MyBase.OnSettingsClick()
     End Sub
 End Class
