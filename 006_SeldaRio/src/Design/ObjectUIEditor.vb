@@ -104,9 +104,12 @@ Namespace Design
             Dim t As Type = value.GetType
 
             ' Inherited attributes count, so a subclass gets its base class's editor. When several
-            ' are found, the first is taken.
+            ' are found, the first one for a UITypeEditor is taken.
             If t.IsDefined(GetType(EditorAttribute), True) Then
-                Return DirectCast(t.GetCustomAttributes(GetType(EditorAttribute), True)(0), EditorAttribute)
+                For Each a As EditorAttribute In t.GetCustomAttributes(GetType(EditorAttribute), True)
+                    If System.Type.GetType(a.EditorBaseTypeName) Is GetType(UITypeEditor) Then Return a
+                Next
+                Return Nothing
             Else
                 Return Nothing
             End If
