@@ -161,8 +161,9 @@ Namespace Forms
     Private Sub ListViewAssamblies_DoubleClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ListViewAssamblies.DoubleClick
       ' A double-click with no selected item does nothing.
       If ListViewAssamblies.SelectedItems.Count > 0 Then
-        Dim dialog As New PropertyGridDialog()
-        dialog.ShowDialog(ListViewAssamblies.SelectedItems.Item(0).Tag)
+        Using dialog As New PropertyGridDialog()
+          dialog.ShowDialog(ListViewAssamblies.SelectedItems.Item(0).Tag)
+        End Using
       End If
 
     End Sub
