@@ -51,7 +51,7 @@ Public Class ArrowShape
 
     Protected Overrides Sub OnSizeChanged(ByVal e As System.EventArgs)
         MyBase.OnSizeChanged(e)
-
+        Invalidate()
     End Sub
 
     Protected Overrides Sub OnForeColorChanged(ByVal e As System.EventArgs)
@@ -77,7 +77,7 @@ Public Class ArrowShape
                 e.Graphics.DrawLine(p, _ArrowHeadSize + t, CInt(Me.Height / 2 - _ArrowHeadSize), t, CInt(Me.Height / 2 + t))
                 e.Graphics.DrawLine(p, _ArrowHeadSize + t, CInt(Me.Height / 2 + _ArrowHeadSize), t, CInt(Me.Height / 2 - t))
             Case System.Windows.Forms.ArrowDirection.Right
-                e.Graphics.DrawLine(p, b, CInt(Me.Height / 2), Me.Width, CInt(Me.Height / 2))
+                e.Graphics.DrawLine(p, 0, CInt(Me.Height / 2), Me.Width - b, CInt(Me.Height / 2))
                 e.Graphics.DrawLine(p, Me.Width - _ArrowHeadSize - t, CInt(Me.Height / 2 - _ArrowHeadSize), Me.Width - t, CInt(Me.Height / 2 + t))
                 e.Graphics.DrawLine(p, Me.Width - _ArrowHeadSize - t, CInt(Me.Height / 2 + _ArrowHeadSize), Me.Width - t, CInt(Me.Height / 2 - t))
             Case System.Windows.Forms.ArrowDirection.Up
@@ -89,7 +89,7 @@ Public Class ArrowShape
                 e.Graphics.DrawLine(p, CInt(Me.Width / 2 - _ArrowHeadSize), Me.Height - _ArrowHeadSize, CInt(Me.Width / 2 + t), Me.Height - t)
                 e.Graphics.DrawLine(p, CInt(Me.Width / 2 + _ArrowHeadSize), Me.Height - _ArrowHeadSize, CInt(Me.Width / 2 - t), Me.Height - t)
         End Select
-
+        p.Dispose()
     End Sub
 
 End Class
