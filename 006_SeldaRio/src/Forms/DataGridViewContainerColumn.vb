@@ -79,7 +79,7 @@ Namespace Forms
                     _Control.Width = Me.Width
                 End If
                 _Control.Top = MyBase.DataGridView.ColumnHeadersHeight
-                _Control.Height = MyBase.DataGridView.Height - MyBase.DataGridView.Top
+                _Control.Height = MyBase.DataGridView.Height - MyBase.DataGridView.ColumnHeadersHeight
                 _Control.Visible = True
                 _Control.Invalidate()
             Else
