@@ -78,6 +78,7 @@ Public Class ExceptionDialog
             Me.ButtonDetail.Visible = False
             Me.Text = Path.GetFileNameWithoutExtension(My.Application.Info.AssemblyName)
         Else
+            Me.ButtonDetail.Visible = True
             Me.Text = Path.GetFileNameWithoutExtension(My.Application.Info.AssemblyName) & ": " & _ex.GetType().Name
         End If
 
@@ -129,10 +130,11 @@ Public Class ExceptionDialog
 
             ' Add an Ellipsis ( … ) if Text does not fit. 
             fmt.Trimming = StringTrimming.EllipsisCharacter
-            fmt.FormatFlags = StringFormatFlags.DirectionVertical
+            fmt.FormatFlags = StringFormatFlags.NoWrap
 
             textGraphics.MeasureString(textToFit, textFont, lengthAvailable.Size, fmt, _
                 charactersFittingLength, linesFilled)
+            fmt.Dispose()
         End Using
 
         ' Accounting if the existing Text fits in 
