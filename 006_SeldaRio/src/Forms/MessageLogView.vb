@@ -302,7 +302,7 @@ Public Class MessageLogView
     <Category("Detail View")>
     Public Property DetailsVisible As Boolean
         Get
-            Return ListViewDetailMessages.Visible
+            Return _DetailsVisible
         End Get
         Set(value As Boolean)
             ' Routed through ShowDetails and HideDetails so the saved height and the toolbar
@@ -373,6 +373,7 @@ Public Class MessageLogView
 
     Public Sub New()
         Me.InitializeComponent()
+        _DetailsVisible = ListViewDetailMessages.Visible
         AddHandler SeldaRio.Localization.UICultureChanger.UICultureChanged, AddressOf UICultureChanged
         ' Sets the count label to zero messages before anything is logged.
         ClearMessagesNoEvent()
@@ -601,9 +602,11 @@ Public Class MessageLogView
     End Function
 
     Private _ListViewHeightSave As Integer = 150
+    Private _DetailsVisible As Boolean
     Public Sub ShowDetails()
         If DetailsVisible Then Exit Sub
         Me.ListViewDetailMessages.Visible = True
+        _DetailsVisible = True
 
         ' A very small saved height would reopen the list almost collapsed, so it falls back to
         ' 150.
@@ -641,6 +644,7 @@ Public Class MessageLogView
         If Not Me.DetailsVisible Then Exit Sub
 
         Me.ListViewDetailMessages.Visible = False
+        _DetailsVisible = False
         ' Hiding does not change the list's Height, so the value read here is the height to
         ' restore in ShowDetails.
         _ListViewHeightSave = Me.ListViewDetailMessages.Height
