@@ -62,8 +62,9 @@ Public Class MessageLogViewDetailDialog
         If ListViewDetails.SelectedItems.Count > 0 Then
             Dim item As ListViewItem = ListViewDetails.SelectedItems(0)
             If Not item.Tag Is Nothing Then
-                Dim dlg As New PropertyGridDialog()
-                dlg.ShowDialog(item.Tag)
+                Using dlg As New PropertyGridDialog()
+                    dlg.ShowDialog(item.Tag)
+                End Using
             End If
         End If
     End Sub
