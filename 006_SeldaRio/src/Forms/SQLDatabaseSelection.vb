@@ -378,7 +378,7 @@ Namespace Forms
 				Me.Invoke(New Windows.Forms.MethodInvoker(AddressOf Me.PopulateServerComboBox))
 			Else
 				Me.PictureBoxLoadingServers.Visible = False
-				Me.refreshServersButton.Enabled = True
+				Me.refreshServersButton.Enabled = Me._enableServerSelection
 
 				'stuff our servers in the server combo box
 				Me.serverComboBox.Items.Clear()

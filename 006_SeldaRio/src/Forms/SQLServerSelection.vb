@@ -336,7 +336,7 @@ Public Class SQLServerSelection
         Else
             Me.PictureBoxLoadingServers.Visible = False
 
-            Me.refreshServersButton.Enabled = True
+            Me.refreshServersButton.Enabled = Me._enableServerSelection
 
             Me.serverComboBox.Items.Clear()
 
