@@ -64,8 +64,8 @@ Namespace Forms
                             _TreeGridView.SubItems.Rows.Add(_SubItems)
                         End If
 
-                        ' Root rows are always shown. Deeper rows follow IsVisible.
-                        If IsVisible Or Level = 0 Then
+                        ' Root rows are always shown. Deeper rows are shown when every ancestor is expanded.
+                        If AncestorsExpanded() Or Level = 0 Then
                             ShowSubItems()
                         Else
                             HideSubItems()
@@ -168,12 +168,24 @@ Namespace Forms
 
             ' Also make children visible
             For Each Node As TreeGridNode In Nodes
-                ' Only visible children are shown. A collapsed child's own children stay hidden.
-                If Node.IsVisible Then
+                ' Children are shown only when this node is expanded. A collapsed child's own children stay hidden.
+                If IsExpanded Then
                     Node.ShowSubItems()
                 End If
             Next
         End Sub
+
+        ''' <summary>
+        ''' Returns True when every ancestor of this node is expanded
+        ''' </summary>
+        Private Function AncestorsExpanded() As Boolean
+            Dim p As System.Windows.Forms.TreeNode = Parent
+            While p IsNot Nothing
+                If Not p.IsExpanded Then Return False
+                p = p.Parent
+            End While
+            Return True
+        End Function
 
         ''' <summary>
         ''' Hides this node and all subnodes its subitems
