@@ -96,6 +96,7 @@ Public Class UnhandledExceptionDialog
             ButtonDetail.Visible = False
             Me.Text = Path.GetFileNameWithoutExtension(My.Application.Info.AssemblyName)
         Else
+            ButtonDetail.Visible = True
             ' For example, this gives a title like "App: NullReferenceException".
             Me.Text = Path.GetFileNameWithoutExtension(My.Application.Info.AssemblyName) & ": " & Me._ex.GetType.Name
         End If
@@ -152,12 +153,13 @@ Public Class UnhandledExceptionDialog
         Dim layoutRect As Rectangle = textBox.ClientRectangle
         Using graphic As Graphics = textBox.CreateGraphics()
             Dim formatFlags As StringFormatFlags = StringFormatFlags.NoWrap
-            Dim stringFormat As New StringFormat(formatFlags)
-            stringFormat.LineAlignment = StringAlignment.Center
-            stringFormat.Alignment = StringAlignment.Near
-            stringFormat.Trimming = StringTrimming.EllipsisCharacter
-            stringFormat.FormatFlags = StringFormatFlags.DirectionVertical
-            graphic.MeasureString(textToFit, font, layoutRect.Size, stringFormat, charsFitted, linesFilled)
+            Using stringFormat As New StringFormat(formatFlags)
+                stringFormat.LineAlignment = StringAlignment.Center
+                stringFormat.Alignment = StringAlignment.Near
+                stringFormat.Trimming = StringTrimming.EllipsisCharacter
+                stringFormat.FormatFlags = StringFormatFlags.NoWrap
+                graphic.MeasureString(textToFit, font, layoutRect.Size, stringFormat, charsFitted, linesFilled)
+            End Using
 
         End Using
 
