@@ -27,7 +27,7 @@ Namespace Localization
         Public Function GetAplicableCulture() As CultureInfo
             Dim _UICulture As CultureInfo = My.Application.UICulture
             Dim ResourceFileName As String = Me.GetResourceFileName(_UICulture)
-            Dim manifestResourceStream As Stream = MainAssembly.GetManifestResourceStream(_contextTypeInfo, ResourceFileName)
+            Dim manifestResourceStream As Stream = Assembly.GetEntryAssembly().GetManifestResourceStream(_contextTypeInfo, ResourceFileName)
             If (manifestResourceStream Is Nothing) Then
                 Try
                     Dim satelliteContractVersion As Assembly = Me._contextTypeInfo.Assembly.GetSatelliteAssembly(_UICulture)
@@ -49,6 +49,7 @@ Namespace Localization
                     End If
                 End Try
             Else
+                manifestResourceStream.Dispose()
                 Return _UICulture
             End If
         End Function
