@@ -32,6 +32,7 @@ Public Class ScreenShotProvider
             Cursor.Current.Draw(g, cur)
 
         End If
+        g.Dispose()
         Return bmp
     End Function
 
@@ -44,17 +45,19 @@ Public Class ScreenShotProvider
     End Function
 
     ''' <summary>
-    ''' Everything outside the application's open forms is painted with fillingBrush. DesktopBounds
+    ''' Everything outside the application's open forms is painted with fillingBrush. Bounds
     ''' are used directly as bitmap coordinates, so forms on other screens leave no gap.
     ''' </summary>
     Public Shared Function CaptureAllForms(ByVal fillingBrush As Brush, ByVal includeCursor As Boolean) As Bitmap
         Dim res As Bitmap = CaptureScreenshot(includeCursor)
         Dim reg As New Region(New Rectangle(0, 0, res.Width, res.Height))
         For Each frm As Form In Application.OpenForms
-            reg.Exclude(frm.DesktopBounds)
+            reg.Exclude(frm.Bounds)
         Next
         Dim g As Graphics = Graphics.FromImage(res)
         g.FillRegion(fillingBrush, reg)
+        g.Dispose()
+        reg.Dispose()
         Return res
     End Function
 End Class
