@@ -35,9 +35,11 @@ Namespace Strings.Rtf
     ''' <remarks></remarks>
     Public Shared Function UnescapeRTF(ByVal RTF As String) As String
       ' Each quote word includes its delimiting space, so "\lquote x" becomes "'x".
-      Return ReplaceHexIdentifiers(RTF.Replace("[space]", " ") _
+      ' An escaped backslash is split out first so it cannot take part in any other escape.
+      Dim parts As String() = RTF.Split(New String() {"\\"}, StringSplitOptions.None)
+      For i As Integer = 0 To parts.Length - 1
+        parts(i) = ReplaceHexIdentifiers(parts(i).Replace("[space]", " ") _
                                      .Replace("[tab]", vbTab) _
-                                     .Replace("\\", "\") _
                                      .Replace("\{", "{") _
                                      .Replace("\}", "}") _
                                      .Replace("\~", "~") _
@@ -47,6 +49,8 @@ Namespace Strings.Rtf
                                      .Replace("\rquote ", "'") _
                                      .Replace("\ldblquote ", """") _
                                      .Replace("\rdblquote ", """"))
+      Next
+      Return String.Join("\", parts)
     End Function
 
     Public Shared Function ReplaceHexIdentifiers(ByVal rtf As String) As String
