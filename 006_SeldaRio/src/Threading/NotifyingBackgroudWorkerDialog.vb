@@ -179,5 +179,12 @@ Public Class NotifyingBackgroudWorkerDialog
         OnCloseForm()
     End Sub
 
+    Private Sub NotifyingBackgroudWorkerDialog_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
+        If Me._Progress IsNot Nothing Then
+            RemoveHandler Me._Progress.ProgressChanged, AddressOf OnWorkProgressChanged
+            RemoveHandler Me._Progress.ProgressTotalChanged, AddressOf OnWorkProgressTotalChanged
+        End If
+    End Sub
+
 End Class
 End Namespace
