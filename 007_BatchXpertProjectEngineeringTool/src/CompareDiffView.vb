@@ -56,11 +56,11 @@ Public Class CompareDiffView
                     Item.SubItems.Add("")
                     Item.SubItems.Add("")
                     With TableDiff.TaglistRow
-                        Item.SubItems.Add(!NO)
-                        Item.SubItems.Add(!CODE)
-                        Item.SubItems.Add(!TEXT_0)
-                        Item.SubItems.Add(!TEXT_1)
-                        Item.SubItems.Add(!TEXT_2)
+                        Item.SubItems.Add(Convert.ToString(!NO))
+                        Item.SubItems.Add(Convert.ToString(!CODE))
+                        Item.SubItems.Add(Convert.ToString(!TEXT_0))
+                        Item.SubItems.Add(Convert.ToString(!TEXT_1))
+                        Item.SubItems.Add(Convert.ToString(!TEXT_2))
                     End With
                     Item.Group = Group
                     ' These keys must match the names set on ImageList in the designer.
@@ -70,11 +70,11 @@ Public Class CompareDiffView
                     Item.SubItems.Add("")
                     Item.SubItems.Add("")
                     With TableDiff.DataBaseRow
-                        Item.SubItems.Add(!NO)
-                        Item.SubItems.Add(!CODE)
-                        Item.SubItems.Add(!TEXT_0)
-                        Item.SubItems.Add(!TEXT_1)
-                        Item.SubItems.Add(!TEXT_2)
+                        Item.SubItems.Add(Convert.ToString(!NO))
+                        Item.SubItems.Add(Convert.ToString(!CODE))
+                        Item.SubItems.Add(Convert.ToString(!TEXT_0))
+                        Item.SubItems.Add(Convert.ToString(!TEXT_1))
+                        Item.SubItems.Add(Convert.ToString(!TEXT_2))
                     End With
                     Item.Group = Group
                     Item.ImageKey = "InListMissing"
@@ -84,17 +84,17 @@ Public Class CompareDiffView
                     For Each Diffname In TableDiff.DiffColumns
                         Dim Item As ListViewItem = ListView.Items.Add(Diffname)
                         With TableDiff.TaglistRow
-                            Item.SubItems.Add(.Item(Diffname))
+                            Item.SubItems.Add(Convert.ToString(.Item(Diffname)))
                         End With
                         With TableDiff.DataBaseRow
-                            Item.SubItems.Add(.Item(Diffname))
+                            Item.SubItems.Add(Convert.ToString(.Item(Diffname)))
                             ' The module number, code and texts come from the database row in this
                             ' case.
-                            Item.SubItems.Add(!NO)
-                            Item.SubItems.Add(!CODE)
-                            Item.SubItems.Add(!TEXT_0)
-                            Item.SubItems.Add(!TEXT_1)
-                            Item.SubItems.Add(!TEXT_2)
+                            Item.SubItems.Add(Convert.ToString(!NO))
+                            Item.SubItems.Add(Convert.ToString(!CODE))
+                            Item.SubItems.Add(Convert.ToString(!TEXT_0))
+                            Item.SubItems.Add(Convert.ToString(!TEXT_1))
+                            Item.SubItems.Add(Convert.ToString(!TEXT_2))
                         End With
                         Item.Group = Group
                         Item.ImageKey = "Edit"

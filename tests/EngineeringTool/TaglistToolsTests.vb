@@ -46,6 +46,14 @@ Namespace EngineeringTool
             Return tool
         End Function
 
+        Private Function ShowCompare() As CompareTaglist
+            Dim compare = Show(New CompareTaglist)
+            compare.PlcComboBox.SelectedIndex = 1
+            compare.FileNameSelection.FileName = New FileInfo(File)
+            compare.ControlModuleImportSelection.UncheckAllItems()
+            Return compare
+        End Function
+
         Private Function Cell(ByVal sheet As String, ByVal row As Integer, ByVal title As String) As String
             Using book As New ExcelPackage(New FileInfo(File))
                 Dim ws = book.Workbook.Worksheets(sheet)
@@ -69,10 +77,7 @@ Namespace EngineeringTool
                      book.Worksheets("AIn").Cells(2, 6).Value = "bar"
                  End Sub)
 
-            Dim compare = Show(New CompareTaglist)
-            compare.PlcComboBox.SelectedIndex = 1
-            compare.FileNameSelection.FileName = New FileInfo(File)
-            compare.ControlModuleImportSelection.UncheckAllItems()
+            Dim compare = ShowCompare()
             compare.ControlModuleImportSelection.ActChecked = True
             compare.ControlModuleImportSelection.DInChecked = True
             compare.ControlModuleImportSelection.AInChecked = True
@@ -91,6 +96,24 @@ Namespace EngineeringTool
 
             Export("Act", "DIn", "AIn")
             Assert.Equal({"Ventil neu", "Ventil P101", "LS103", "bar"}, {Cell("Act", 3, "Text_0"), Cell("Act", 4, "Text_0"), Cell("DIn", 4, "Code"), Cell("AIn", 2, "EngUnit")})
+        End Sub
+
+        <Fact>
+        Public Sub CompareShowsModulesWhoseTextIsEmptyInTheDatabase()
+            Export("Act")
+            Databases.Server.Execute("BatchConfig", "UPDATE BC_ACT SET TEXT_2 = NULL WHERE BC_PLC_NO = 1")
+            Edit(Sub(book)
+                     book.Worksheets("Act").Cells(3, 3).Value = "Ventil neu"
+                     book.Worksheets("Act").DeleteRow(4)
+                 End Sub)
+            Dim compare = ShowCompare()
+            compare.ControlModuleImportSelection.ActChecked = True
+            compare.ButtonCompareSelected.PerformClick()
+            Assert.True(Programs.WaitFor(Function() Application.OpenForms.OfType(Of CompareDiffView).Any))
+            Using view = Application.OpenForms.OfType(Of CompareDiffView).Single
+                Assert.Equal({"TEXT_0:Ventil neu:Ventil V102:2", "Does not exist in taglist:::3"},
+                             view.ListView.Items.Cast(Of ListViewItem).Select(Function(i) i.Text & ":" & i.SubItems(1).Text & ":" & i.SubItems(2).Text & ":" & i.SubItems(3).Text))
+            End Using
         End Sub
 
         <Fact>
