@@ -144,9 +144,9 @@ Public Class BDETestDataBuilder
         If Not GenerateManualInterventions Then
             Return 1
         End If
-        ' Next(0, 100) yields 0 to 99 and the test is <=, so a setting of 10 matches 11 of 100
+        ' Next(0, 100) yields 0 to 99 and the test is <, so a setting of 10 matches 10 of 100
         ' draws.
-        If Rnd.Next(0, 100) <= PercentageInterventions Then
+        If Rnd.Next(0, 100) < PercentageInterventions Then
             Return EventIDs(Rnd.Next(0, EventIDs.Length))
         End If
         Return 1
