@@ -29,7 +29,11 @@ Public Class BatchTraceTestDataGenerator
     Private Sub RefreshView()
         ' Clearing drops the designer's placeholder pages as well, so after the first load only
         ' the two table tabs exist, rebuilt from fresh queries on each call.
+        Dim oldPages As List(Of TabPage) = Me.TabControl1.TabPages.Cast(Of TabPage).ToList()
         Me.TabControl1.TabPages.Clear()
+        For Each oldPage As TabPage In oldPages
+            oldPage.Dispose()
+        Next
         Dim page As TabPage = New TabPage()
         Dim gView As DataGridView = New DataGridView()
         Dim table = New DataTable()
