@@ -74,7 +74,7 @@ Namespace EngineeringTools.Database
             For Each cat As LocalizationCategories In categoriesToLoad
                 'Open Excel
                 Dim xlsFile As New IO.FileInfo(FileName)
-                Dim xls As New ExcelPackage(xlsFile)
+                Using xls As New ExcelPackage(xlsFile)
 
                 ' Sheets are looked up by exact category name. A missing sheet comes back as
                 ' Nothing and is reported below.
@@ -145,6 +145,7 @@ Namespace EngineeringTools.Database
                 Next
 
                 [imports].Add(cat, StripInvalidTexts(DTTable))
+                End Using
             Next
             Return [imports]
         End Function
@@ -158,11 +159,12 @@ Namespace EngineeringTools.Database
             ' LocalizationCategories.
             Dim allnames As New List(Of String)
             Dim xlsFile As New IO.FileInfo(FileName)
-            Dim xls As New ExcelPackage(xlsFile)
+            Using xls As New ExcelPackage(xlsFile)
 
             For Each sheet In xls.Workbook.Worksheets
                 allnames.Add(sheet.Name)
             Next
+            End Using
             Return allnames
         End Function
 
