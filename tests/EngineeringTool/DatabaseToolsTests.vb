@@ -142,6 +142,19 @@ Namespace EngineeringTool
         End Sub
 
         <Fact>
+        Public Sub LocalizationImportKeepsTheTextsOfALanguageThatTheListLacks()
+            Dim file As String = Path.Combine(Databases.Folder, "Localization.xlsx")
+            ShowLocalization(file, "Areas").ButtonExportSelected.PerformClick()
+            Using book As New ExcelPackage(New FileInfo(file))
+                book.Workbook.Worksheets("Areas").DeleteColumn(7)
+                book.Workbook.Worksheets("Areas").Cells(3, 6).Value = "Cold cellar"
+                book.Save()
+            End Using
+            ShowLocalization(file, "Areas").ButtonImportSelected.PerformClick()
+            Assert.Equal({"1|Sudhaus|Brewhouse|Brasserie", "2|Keller|Cold cellar|Cave"}, Databases.Rows("BatchConfig", "SELECT NO, TEXT_0, TEXT_1, TEXT_2 FROM BC_AREAS ORDER BY NO"))
+        End Sub
+
+        <Fact>
         Public Sub LocalizationImportReportsAMissingSheet()
             Dim file As String = Path.Combine(Databases.Folder, "Localization.xlsx")
             ShowLocalization(file, "Areas").ButtonExportSelected.PerformClick()

@@ -159,7 +159,7 @@ Public Class LocalizationListImporter
     ''' </summary>
     Private Sub UploadTextsWithPKasNO(ByVal DataRow As DataRow, ByVal ModuleType As EnumControlModules, Sql As SqlClient.SqlConnection)
         Dim Query As String
-        If Text0 Then
+        If Text0 AndAlso Not IsDBNull(DataRow("TEXT_0")) Then
             Query = "UPDATE {0} SET TEXT_0=@TEXT_0 WHERE NO=@NO"
             ' Only the table name is formatted into the statement. The key and the text go in as
             ' parameters.
@@ -172,7 +172,7 @@ Public Class LocalizationListImporter
             ' uploaded.
             cmd.ExecuteNonQuery()
         End If
-        If Text1 Then
+        If Text1 AndAlso Not IsDBNull(DataRow("TEXT_1")) Then
             Query = "UPDATE {0} SET TEXT_1=@TEXT_1 WHERE NO=@NO"
             Dim cmd As New SqlClient.SqlCommand(String.Format(Query, GetDataBaseTableName(ModuleType)), Sql)
 
@@ -182,7 +182,7 @@ Public Class LocalizationListImporter
             cmd.ExecuteNonQuery()
         End If
 
-        If Text2 Then
+        If Text2 AndAlso Not IsDBNull(DataRow("TEXT_2")) Then
             Query = "UPDATE {0} SET TEXT_2=@TEXT_2 WHERE NO=@NO"
             Dim cmd As New SqlClient.SqlCommand(String.Format(Query, GetDataBaseTableName(ModuleType)), Sql)
 
@@ -199,7 +199,7 @@ Public Class LocalizationListImporter
     ''' </summary>
     Private Sub UploadTextsWithPKasID(ByVal DataRow As DataRow, ByVal ModuleType As EnumControlModules, Sql As SqlClient.SqlConnection)
         Dim Query As String
-        If Text0 Then
+        If Text0 AndAlso Not IsDBNull(DataRow("TEXT_0")) Then
             Query = "UPDATE {0} SET TEXT_0=@TEXT_0 WHERE ID=@NO"
             Dim cmd As New SqlClient.SqlCommand(String.Format(Query, GetDataBaseTableName(ModuleType)), Sql)
 
@@ -209,7 +209,7 @@ Public Class LocalizationListImporter
             cmd.ExecuteNonQuery()
 
         End If
-        If Text1 Then
+        If Text1 AndAlso Not IsDBNull(DataRow("TEXT_1")) Then
             Query = "UPDATE {0} SET TEXT_1=@TEXT_1 WHERE ID=@NO"
             Dim cmd As New SqlClient.SqlCommand(String.Format(Query, GetDataBaseTableName(ModuleType)), Sql)
 
@@ -220,7 +220,7 @@ Public Class LocalizationListImporter
 
 
         End If
-        If Text2 Then
+        If Text2 AndAlso Not IsDBNull(DataRow("TEXT_2")) Then
             Query = "UPDATE {0} SET TEXT_2=@TEXT_2 WHERE ID=@NO"
             Dim cmd As New SqlClient.SqlCommand(String.Format(Query, GetDataBaseTableName(ModuleType)), Sql)
 
