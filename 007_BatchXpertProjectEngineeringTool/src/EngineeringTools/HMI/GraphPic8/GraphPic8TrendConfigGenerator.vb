@@ -56,9 +56,12 @@ Namespace EngineeringTools.HMI.GraphPic8
         ''' folder.
         ''' </summary>
         Public Overrides Sub ExecuteTask()
-            ' The cached unit archive rows belong to the DataSet of a previous run. Clearing them
-            ' makes GetUnitArchive look each archive up again in the config loaded now.
+            ' The cached archive rows belong to the DataSet of a previous run. Clearing them
+            ' makes the archive getters look each archive up again in the config loaded now.
             _UnitArchives.Clear()
+            _LongTermAchiveData = Nothing
+            _ShortTermAchiveData = Nothing
+            _FConvArchiveData = Nothing
 
             ''' The configuration file for Graphpic trending:
             ''' - It stores the trends of the values (mainly from A-, C- and P-Modules)
