@@ -16,8 +16,8 @@ Public Class Movicon
     Private ReadOnly Property Settings As BasicSettings = ApplicationSettings.Instance.BasicSettings
 
     Private Sub GenerateAlarmLists()
-        ' A PLC is demanded only when at least one control module is checked.
-        If (ControlModuleList.isModuleSelected AndAlso PlcComboBox.SelectedPLC Is Nothing) Then
+        ' A PLC is demanded before any generator is built, since its number is always read.
+        If (PlcComboBox.SelectedPLC Is Nothing) Then
             Throw New ArgumentException("no PLC selected")
         End If
 
@@ -30,7 +30,7 @@ Public Class Movicon
         BeginWork(generator)
     End Sub
     Private Sub GenerateControlModuleTextLists()
-        If (ControlModuleList.isModuleSelected AndAlso PlcComboBox.SelectedPLC Is Nothing) Then
+        If (PlcComboBox.SelectedPLC Is Nothing) Then
             Throw New ArgumentException("no PLC selected")
         End If
         Dim generator As New MoviconCMTextlistGenerator
@@ -42,7 +42,7 @@ Public Class Movicon
     End Sub
 
     Private Sub GenerateProcessModuleTextLists()
-        If (ProcessModuleList.IsModuleSelected AndAlso PlcComboBox.SelectedPLC Is Nothing) Then
+        If (PlcComboBox.SelectedPLC Is Nothing) Then
             Throw New ArgumentException("no PLC selected")
         End If
         Dim generator As New MoviconProcessTextlistGenerator
