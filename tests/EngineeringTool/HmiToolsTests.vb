@@ -72,6 +72,7 @@ Namespace EngineeringTool
 
         <Fact>
         Public Sub MoviconWritesTheListsOfTheChosenPlc()
+            Databases.Server.Execute("BatchConfig", "UPDATE BC_AIN SET TEXT_0 = 'Drück ' || CODE WHERE CODE = 'PT201'")
             Dim tool = Show(New Movicon.Movicon)
             tool.PlcComboBox.SelectedIndex = 2
             tool.ControlModuleList.CheckAllItems()
@@ -83,6 +84,7 @@ Namespace EngineeringTool
             tool.ButtonGenerateCMTextList.PerformClick()
             tool.ButtonGeneratePMTextList.PerformClick()
             Assert.Contains("PLCx2_Act001_GAl;V201: Ventil V201;V201: Valve V201;V201: Vanne V201", Read("PLC2_AlarmTextLists.csv"))
+            Assert.Contains("PT201: Drück PT201", Read("PLC2_AlarmTextLists.csv"))
             Assert.Contains("V;PLCx2_Act001_GAl;;Bit;Flag;0.0;;Alarms;", Read("PLC2_AlarmVariableLists.csv"))
             Assert.Contains("[DRV]S7 TCP.Sta=PLCx2|Addr=DB2.DBX34.0", Read("PLC2_AlarmVariableLists.csv"))
             Assert.Contains("V201", Read("PLC2_TextLists.csv"))

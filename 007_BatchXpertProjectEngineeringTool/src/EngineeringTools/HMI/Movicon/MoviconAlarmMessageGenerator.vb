@@ -94,7 +94,7 @@ Namespace EngineeringTools.HMI.Movicon
             ' preparation.
             If NewFile.Directory.Exists = False Then NewFile.Directory.Create()
             ' Append is False, so an existing file from an earlier run is replaced, not extended.
-            FileIO.FileSystem.WriteAllText(NewFilePath, StringWriter.ToString(AlarmTextTable), False, System.Text.Encoding.ASCII)
+            FileIO.FileSystem.WriteAllText(NewFilePath, StringWriter.ToString(AlarmTextTable), False, System.Text.Encoding.UTF8)
 
             LogInfo("Saved Alarm Texts to Disk at: " & NewFilePath)
 
@@ -109,7 +109,7 @@ Namespace EngineeringTools.HMI.Movicon
             NewFilePath = $"{OutputPath}\PLC{PlcNo}_AlarmVariableLists.csv"
             NewFile = New IO.FileInfo(NewFilePath)
             If NewFile.Directory.Exists = False Then NewFile.Directory.Create()
-            ' The variable file is written as UTF8, while the text file above is written as ASCII.
+            ' The variable file is written as UTF8, like the text file above.
             FileIO.FileSystem.WriteAllText(NewFilePath, StringWriter.ToString(AlarmVariableTable), False, System.Text.Encoding.UTF8)
 
             LogInfo("Saved Alarm Variables to Disk at: " & NewFilePath)
