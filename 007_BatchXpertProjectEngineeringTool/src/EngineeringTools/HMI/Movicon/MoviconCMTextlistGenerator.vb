@@ -60,7 +60,7 @@ Namespace EngineeringTools.HMI.Movicon
         ''' empty list row.
         ''' </summary>
         Public Overrides Sub ExecuteTask()
-            Me.ProgressTotal = 8
+            Me.ProgressTotal = 9
             Me.Progress = 0
 
             ' The whole file is built in memory and written at the end, so a failure in any
