@@ -108,8 +108,9 @@ Public Class WinCCFlexible
     Private Sub AlarmMessageSettingsButton_Click(sender As Object, e As EventArgs) Handles AlarmMessageSettingsButton.Click
         Try
             ' The dialog edits the shared WinCCFlexibleSettings instance directly.
-            Dim Settingsform As New SeldaRio.Forms.PropertyGridDialog(ApplicationSettings.Instance.WinCCFlexibleSettings)
-            Settingsform.ShowDialog()
+            Using Settingsform As New SeldaRio.Forms.PropertyGridDialog(ApplicationSettings.Instance.WinCCFlexibleSettings)
+                Settingsform.ShowDialog()
+            End Using
         Catch ex As Exception
             ErrorHandler(ex)
         End Try
