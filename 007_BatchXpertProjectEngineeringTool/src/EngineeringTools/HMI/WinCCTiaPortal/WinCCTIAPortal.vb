@@ -58,7 +58,7 @@ Public Class WinCCTIAPortal
          "Continue anyway?", MsgBoxStyle.YesNo) <> MsgBoxResult.Yes Then Throw New Exception("Generation aborted by the user")
       End If
 
-      If ControlModuleList.isModuleSelected = True AndAlso PlcComboBox.SelectedPLC Is Nothing Then
+      If PlcComboBox.SelectedPLC Is Nothing Then
          MsgBox("no PLC Selected", MsgBoxStyle.Critical)
          Throw New ArgumentException("no PLC selected")
       End If
@@ -140,10 +140,10 @@ Public Class WinCCTIAPortal
 
       Try
 
-         Dim f As SeldaRio.Forms.PropertyGridDialog
-         f = New SeldaRio.Forms.PropertyGridDialog(ApplicationSettings.Instance.AlarmMessageSettings)
+         Using f As New SeldaRio.Forms.PropertyGridDialog(ApplicationSettings.Instance.AlarmMessageSettings)
 
-         f.ShowDialog()
+            f.ShowDialog()
+         End Using
 
       Catch ex As Exception
          ErrorHandler(ex)
