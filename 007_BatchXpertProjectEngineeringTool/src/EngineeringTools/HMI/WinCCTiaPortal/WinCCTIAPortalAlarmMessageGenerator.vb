@@ -53,7 +53,7 @@ Public Class WinCCTIAPortalAlarmMessageGenerator
 #Region "Alarm List"
     Private Sub GenerateAlarmListsForCulture(culture As Globalization.CultureInfo, bXlang As EnumLanguageID)
         LogInfo("Starting Generation for culture '" & culture.Name & "'", "Alarms")
-        Dim Excelport As New OfficeOpenXml.ExcelPackage
+        Using Excelport As New OfficeOpenXml.ExcelPackage
         Dim table As ExcelWorksheet = Excelport.Workbook.Worksheets.Add("DiscreteAlarms")
         ' The header must be written before any module rows. The Name column reads
         ' Dimension.End.Row, which would be Nothing on an empty sheet.
@@ -122,6 +122,7 @@ Public Class WinCCTIAPortalAlarmMessageGenerator
         Excelport.SaveAs(aFile)
 
         LogInfo("Saved File to Disk for culture '" & culture.Name & " at: " & path)
+        End Using
 
     End Sub
     Private Sub GenerateALActs(table As OfficeOpenXml.ExcelWorksheet, culture As Globalization.CultureInfo, bXlang As EnumLanguageID)
@@ -327,7 +328,7 @@ Public Class WinCCTIAPortalAlarmMessageGenerator
     ''' </summary>
     Private Sub GenerateWarningListsForCulture(culture As Globalization.CultureInfo, bXlang As EnumLanguageID)
         LogInfo("Starting Generation for culture '" & culture.Name & "'", "Warnings")
-        Dim Excelport As New OfficeOpenXml.ExcelPackage
+        Using Excelport As New OfficeOpenXml.ExcelPackage
         Dim table As ExcelWorksheet = Excelport.Workbook.Worksheets.Add("DiscreteAlarms")
         ApendRow(table, {
             "ID",
@@ -379,6 +380,7 @@ Public Class WinCCTIAPortalAlarmMessageGenerator
         Excelport.SaveAs(aFile)
 
         LogInfo("Saved File to Disk for culture '" & culture.Name & " at: " & path)
+        End Using
 
     End Sub
     Private Sub GenerateWarAIns(table As OfficeOpenXml.ExcelWorksheet, culture As Globalization.CultureInfo, bXlang As EnumLanguageID)
