@@ -59,8 +59,9 @@ Public Class SimaticTIA1200
 
     Private Sub SettingsButton_Click(sender As Object, e As EventArgs) Handles SettingsButton.Click
         Try
-            Dim SettingsDialog As New PropertyGridDialog(S7Settings)
-            SettingsDialog.ShowDialog()
+            Using SettingsDialog As New PropertyGridDialog(S7Settings)
+                SettingsDialog.ShowDialog()
+            End Using
         Catch ex As Exception
             ErrorHandler(ex)
         End Try
@@ -91,8 +92,9 @@ Public Class SimaticTIA1200
     Private Sub ButtonHelpAlarm_Click(sender As Object, e As EventArgs) Handles ButtonHelpAlarm.Click
 
         ' Create an instance of the form to be displayed
-        Dim form2 As New SimatictiaHelp()
-        form2.ShowDialog()
+        Using form2 As New SimatictiaHelp()
+            form2.ShowDialog()
+        End Using
 
 
     End Sub
