@@ -138,8 +138,9 @@ Partial Public Class SimaticTia1500
         BatchConfig.Load()
         Dim Errors = BatchConfigConsistencyChecker.IOConfigurationCheck(BatchConfig.DataSet)
         If Errors.Count > 0 Then
-            Dim d As New BatchConfigConsistencyDialog(BatchConfig.DataSet, Errors)
-            d.ShowDialog()
+            Using d As New BatchConfigConsistencyDialog(BatchConfig.DataSet, Errors)
+                d.ShowDialog()
+            End Using
             If (MessageBox.Show("Found inconsistencies in Control module configuration. This may lead to generated source files that can not be compiled, however you can repair them manually." & Environment.NewLine & Environment.NewLine & "Do you want to generate sources anyway?",
                     "Generate anyway",
                     MessageBoxButtons.YesNo) = DialogResult.No) Then
@@ -179,8 +180,9 @@ Partial Public Class SimaticTia1500
         Try
             ' The dialog is modal and owned by this control, so generation cannot start while
             ' settings are being edited.
-            Dim d As New PropertyGridDialog(S7Settings)
-            d.ShowDialog(Me)
+            Using d As New PropertyGridDialog(S7Settings)
+                d.ShowDialog(Me)
+            End Using
         Catch ex As Exception
             ErrorHandler(ex)
         End Try
