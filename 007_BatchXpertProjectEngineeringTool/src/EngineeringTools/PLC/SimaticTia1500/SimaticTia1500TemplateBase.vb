@@ -36,7 +36,9 @@ Namespace EngineeringTools.PLC.SimaticTia1500
             ElseIf IO.File.Exists(FilePathInSDK) Then
                 Return IO.File.ReadAllText(FilePathInSDK)
             Else
-                Return New IO.StreamReader(localAssemblyPath.GetManifestResourceStream(ResourceName)).ReadToEnd()
+                Using reader As New IO.StreamReader(localAssemblyPath.GetManifestResourceStream(ResourceName))
+                    Return reader.ReadToEnd()
+                End Using
             End If
         End Function
 
