@@ -231,7 +231,7 @@ Partial Class SimaticV5x
         Me.FileNameSelection.Dock = System.Windows.Forms.DockStyle.Fill
         Me.FileNameSelection.FileFilter = Nothing
         Me.FileNameSelection.FileNameString = "C:\Program Files (x86)\Microsoft Visual Studio 10.0\Common7\IDE\"
-        Me.FileNameSelection.InvalidFileNameColor = System.Drawing.Color.LightGreen
+        Me.FileNameSelection.InvalidFileNameColor = System.Drawing.Color.Salmon
         Me.FileNameSelection.Location = New System.Drawing.Point(115, 16)
         Me.FileNameSelection.Name = "FileNameSelection"
         Me.FileNameSelection.SelectionType = SeldaRio.Forms.FileNameSelectionTextBox.EnumSelectionType.[Select]
