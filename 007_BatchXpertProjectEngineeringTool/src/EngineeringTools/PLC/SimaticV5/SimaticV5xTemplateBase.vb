@@ -32,7 +32,9 @@ Namespace EngineeringTools.PLC.SimaticV5
             ElseIf File.Exists(FileinProgramInSDKFolder) Then
                 Return File.ReadAllText(FileinProgramInSDKFolder)
             Else
-                Return New StreamReader(CurrentAssembly.GetManifestResourceStream(ResourceName)).ReadToEnd()
+                Using Reader As New StreamReader(CurrentAssembly.GetManifestResourceStream(ResourceName))
+                    Return Reader.ReadToEnd()
+                End Using
             End If
         End Function
 
