@@ -24,9 +24,9 @@ Namespace EngineeringTools.Taglist.Compare
 #Region "Methods"
 
         Private Sub ApplyFilenameHeuristics(Filename As String)
-            ' The group takes one optional character before the digit. "PLC01" parses to 1 and
+            ' The group takes one optional character before the digits. "PLC01" parses to 1 and
             ' "PLC 3" to 3, while "PLC_2" fails TryParse and is skipped.
-            Dim plcnoFilenameRegex As New System.Text.RegularExpressions.Regex("PLC(.?[1-9])")
+            Dim plcnoFilenameRegex As New System.Text.RegularExpressions.Regex("PLC(.?[0-9]+)")
             For Each PlcNameMatch As System.Text.RegularExpressions.Match In plcnoFilenameRegex.Matches(Filename)
                 Dim plcno As Integer
                 If PlcNameMatch.Groups.Count >= 2 AndAlso Integer.TryParse(PlcNameMatch.Groups(1).Value, plcno) Then
