@@ -132,6 +132,7 @@ Friend Class TaglistExporter
             TaglistPackage = New ExcelPackage(fileInfo)
         End If
 
+        Try
         ' Twelve matches the twelve export steps below. Progress goes up for every step, whether
         ' or not that module type is selected, so the bar always reaches the total.
         ProgressTotal = 12
@@ -203,6 +204,9 @@ Friend Class TaglistExporter
         ' This is the only place the workbook is written. If any exporter throws, nothing is
         ' saved, and an existing file keeps its earlier contents.
         TaglistPackage.Save()
+        Finally
+            TaglistPackage.Dispose()
+        End Try
     End Sub
 
     ''' <summary>
