@@ -37,6 +37,10 @@ Public Class ImportPreview
             Grid.Columns.Add(New DataGridViewCheckBoxColumn With {.HeaderText = "Selection", .FalseValue = False, .TrueValue = True})
             Grid.Columns.Item(0).ContextMenuStrip = Me.ContextMenuStripSelection
             Grid.ContextMenuStrip = Me.ContextMenuStripSelection
+            ' Sorting the bound grid rebuilds its rows and drops the unbound ticks, so the bound
+            ' columns are sorted by SortKeepingSelection, which puts the ticks back.
+            AddHandler Grid.ColumnAdded, Sub(s As Object, e As DataGridViewColumnEventArgs) e.Column.SortMode = DataGridViewColumnSortMode.Programmatic
+            AddHandler Grid.ColumnHeaderMouseClick, AddressOf SortKeepingSelection
             Dim bs As New BindingSource
             bs.DataSource = Table
             Grid.DataSource = bs
@@ -109,6 +113,17 @@ Public Class ImportPreview
         Next
         Return selectedModules
     End Function
+
+    Private Sub SortKeepingSelection(sender As Object, e As DataGridViewCellMouseEventArgs)
+        Dim Grid As DataGridView = sender
+        Dim Column As DataGridViewColumn = Grid.Columns(e.ColumnIndex)
+        If Column.SortMode <> DataGridViewColumnSortMode.Programmatic Then Exit Sub
+        Dim Ticked = Grid.Rows.Cast(Of DataGridViewRow).Where(Function(r) r.Cells(0).EditedFormattedValue = True).Select(Function(r) CType(r.DataBoundItem, DataRowView).Row).ToList
+        Grid.Sort(Column, If(Grid.SortedColumn Is Column AndAlso Grid.SortOrder = SortOrder.Ascending, ComponentModel.ListSortDirection.Descending, ComponentModel.ListSortDirection.Ascending))
+        For Each Row As DataGridViewRow In Grid.Rows
+            Row.Cells(0).Value = Ticked.Contains(CType(Row.DataBoundItem, DataRowView).Row)
+        Next
+    End Sub
 
     Private Sub SelectAllToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles SelectAllToolStripMenuItem.Click
         SelectAll()
