@@ -117,6 +117,17 @@ Namespace EngineeringTool
         End Sub
 
         <Fact>
+        Public Sub AListWithoutAColumnForALanguageIsImportedWithTheOtherTexts()
+            Export("Act")
+            Edit(Sub(book)
+                     Dim sheet = book.Worksheets("Act")
+                     sheet.DeleteColumn(Enumerable.Range(1, sheet.Dimension.End.Column).First(Function(c) sheet.Cells(1, c).Text = "Text_2"))
+                 End Sub)
+            ShowImport().ButtonImportSelected.PerformClick()
+            Assert.Equal({"1|Ventil V101|Valve|Ventil V101", "2|Ventil V102|Valve|Ventil V102", "3|Ventil P101|Valve|Ventil P101"}, Databases.Rows("BatchConfig", "SELECT NO, TEXT_0, TEXT_1, TEXT_2 FROM BC_ACT WHERE BC_PLC_NO = 1 ORDER BY NO"))
+        End Sub
+
+        <Fact>
         Public Sub PreviewImportsTheSelectedModulesTruncatedAndChecksTheirAddresses()
             ApplicationSettings.Instance.TagListImportSettings.AutomaticTruncateLongSymbols = True
             ApplicationSettings.Instance.TagListImportSettings.AutomaticTruncateLongDescriptions = False

@@ -680,7 +680,7 @@ Namespace EngineeringTools.Taglist.Import
         End Function
 
         Private Function SanitizeText(obj As Object) As String
-            If IsDBNullOrEmpty(obj) Then Return obj
+            If IsDBNullOrEmpty(obj) Then Return ""
             Dim U = TryCast(obj, String)
             If U Is Nothing Then Return obj
             ' CR LF is replaced first with a space; lone LF or CR characters are then removed
