@@ -7,29 +7,33 @@ Public Class ProjectHandling
     End Sub
 
     Private Sub ButtonNewProject_Click(sender As Object, e As EventArgs) Handles ButtonNewProject.Click
-        Dim form As New NewProjectFile
-        form.ShowDialog()
+        Using form As New NewProjectFile
+            form.ShowDialog()
+        End Using
     End Sub
 
     Private Sub ButtonCreateProjectFromBak_Click(sender As Object, e As EventArgs) Handles ButtonCreateProjectFromBak.Click
-        Dim fd As New OpenFileDialog()
+        Using fd As New OpenFileDialog()
 
-        fd.Filter = "BatchXert Backup files|*.bxbak"
-        fd.InitialDirectory = "C:\Daten\Backup"
-        ' On cancel, no project form opens.
-        If fd.ShowDialog() = DialogResult.OK Then
-            Dim t As New NewProjectFile()
-            ' Filled before showing, so the dialog opens with the backup's values.
-            t.FillFormFromBxBackupFile(New IO.FileInfo(fd.FileName))
-            t.ShowDialog()
-        End If
+            fd.Filter = "BatchXert Backup files|*.bxbak"
+            fd.InitialDirectory = "C:\Daten\Backup"
+            ' On cancel, no project form opens.
+            If fd.ShowDialog() = DialogResult.OK Then
+                Using t As New NewProjectFile()
+                    ' Filled before showing, so the dialog opens with the backup's values.
+                    t.FillFormFromBxBackupFile(New IO.FileInfo(fd.FileName))
+                    t.ShowDialog()
+                End Using
+            End If
+        End Using
     End Sub
 
     Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
-        Dim f As New NewProjectFile()
-        ' Filled before ShowDialog, since the modal call blocks until the form closes.
-        f.FillFromCurrentInstallation()
-        f.ShowDialog()
+        Using f As New NewProjectFile()
+            ' Filled before ShowDialog, since the modal call blocks until the form closes.
+            f.FillFromCurrentInstallation()
+            f.ShowDialog()
+        End Using
     End Sub
 End Class
 End Namespace
