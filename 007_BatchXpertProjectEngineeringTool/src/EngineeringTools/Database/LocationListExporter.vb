@@ -88,6 +88,7 @@ Namespace EngineeringTools.Database
                 xlPackage = New ExcelPackage(xlFileInfo)
             End If
 
+            Using xlPackage
             'Exportsequence
             ProgressTotal = 7
             Progress += 1
@@ -108,6 +109,7 @@ Namespace EngineeringTools.Database
             ' For a new list this writes the template-based package to TaglistFileName; for an
             ' existing one it overwrites that file.
             xlPackage.Save()
+            End Using
         End Sub
 
         Private Sub ExportAreas(ByVal Worksheet As ExcelWorksheet)

@@ -65,7 +65,7 @@ Namespace EngineeringTools.HMI.WinCCTiaPortal
         Private Sub GenerateTextListsForCulture(culture As Globalization.CultureInfo, bXlang As EnumLanguageID)
 
             LogInfo("Starting Generation for culture '" & culture.Name & "'")
-            Dim package = New ExcelPackage()
+            Using package As New ExcelPackage()
 
             Dim table = package.Workbook.Worksheets.Add("TextList")
             GenerateTLDescriptionWorksheet(table, culture, bXlang)
@@ -120,6 +120,7 @@ Namespace EngineeringTools.HMI.WinCCTiaPortal
             package.SaveAs(fi)
 
             LogInfo("Saved File to Disk for culture '" & culture.Name & " at: " & fn)
+            End Using
 
         End Sub
 
