@@ -153,8 +153,9 @@ Public Class GraphPic8
 
 
     Private Sub TrendConfigSettingsButton_Click(sender As Object, e As EventArgs) Handles TrendConfigSettingsButton.Click
-        Dim propertyDialog As New PropertyGridDialog(ApplicationSettings.Instance.GraphPic8Settings)
-        propertyDialog.ShowDialog()
+        Using propertyDialog As New PropertyGridDialog(ApplicationSettings.Instance.GraphPic8Settings)
+            propertyDialog.ShowDialog()
+        End Using
     End Sub
 
     ''' <summary>

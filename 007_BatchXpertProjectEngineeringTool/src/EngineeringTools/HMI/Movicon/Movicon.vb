@@ -116,8 +116,9 @@ Public Class Movicon
 
     Private Sub AlarmMessageSettingsButton_Click(sender As Object, e As EventArgs) Handles AlarmMessageSettingsButton.Click
         Try
-            Dim settingsForm As New SeldaRio.Forms.PropertyGridDialog(ApplicationSettings.Instance.MoviconSettings)
-            settingsForm.ShowDialog()
+            Using settingsForm As New SeldaRio.Forms.PropertyGridDialog(ApplicationSettings.Instance.MoviconSettings)
+                settingsForm.ShowDialog()
+            End Using
         Catch ex As Exception
             ErrorHandler(ex)
         End Try

@@ -231,9 +231,10 @@ Public Class SimaticV5x : Inherits EngineeringControlBase
         Try
             ' The dialog is given the same settings object that GenerateDataBlocks reads the
             ' 750-module limits from.
-            Dim Dialog As New SeldaRio.Forms.PropertyGridDialog(Me.S7Settings)
+            Using Dialog As New SeldaRio.Forms.PropertyGridDialog(Me.S7Settings)
 
-            Dialog.ShowDialog(Me)
+                Dialog.ShowDialog(Me)
+            End Using
 
         Catch ex As Exception
             Me.ErrorHandler(ex)

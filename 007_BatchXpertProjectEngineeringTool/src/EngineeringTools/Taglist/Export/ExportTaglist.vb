@@ -73,8 +73,9 @@ Public Class ExportTaglist
 
     Private Sub SettingsButton_Click(sender As Object, e As EventArgs) Handles SettingsButton.Click
         Try
-            Dim pdlg As New PropertyGridDialog(ApplicationSettings.Instance.TagListExportSettings)
-            pdlg.ShowDialog()
+            Using pdlg As New PropertyGridDialog(ApplicationSettings.Instance.TagListExportSettings)
+                pdlg.ShowDialog()
+            End Using
         Catch ex As Exception
             ErrorHandler(ex)
         End Try

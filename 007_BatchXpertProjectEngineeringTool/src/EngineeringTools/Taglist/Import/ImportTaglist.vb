@@ -119,8 +119,9 @@ Public Class ImportTaglist
 
     Private Sub SettingsButton_Click(sender As Object, e As EventArgs) Handles SettingsButton.Click
         Try
-            Dim frmDialog As New SeldaRio.Forms.PropertyGridDialog(Settings)
-            frmDialog.ShowDialog()
+            Using frmDialog As New SeldaRio.Forms.PropertyGridDialog(Settings)
+                frmDialog.ShowDialog()
+            End Using
         Catch ex As Exception
             ErrorHandler(ex)
         End Try
