@@ -74,7 +74,9 @@ Public Class SimaticTIA1500AlarmGroupGenerator
             ' The resource name is the namespace plus the file name. A missing resource makes
             ' GetManifestResourceStream return Nothing, and the StreamReader then throws.
             Dim resourceName As String = Me.GetType().Namespace & "." & FileName
-            Return New StreamReader(assembly.GetManifestResourceStream(resourceName)).ReadToEnd()
+            Using reader As New StreamReader(assembly.GetManifestResourceStream(resourceName))
+                Return reader.ReadToEnd()
+            End Using
         End Function
     End Class
 
@@ -94,7 +96,9 @@ Public Class SimaticTIA1500AlarmGroupGenerator
         Private Function GetResourceFile(FileName As String) As String
             Dim assembly = System.Reflection.Assembly.GetExecutingAssembly
             Dim resourceName As String = Me.GetType().Namespace & "." & FileName
-            Return New StreamReader(assembly.GetManifestResourceStream(resourceName)).ReadToEnd()
+            Using reader As New StreamReader(assembly.GetManifestResourceStream(resourceName))
+                Return reader.ReadToEnd()
+            End Using
         End Function
 
     End Class

@@ -160,7 +160,9 @@ Public Class SimaticV5xAlarmGroupGenerator
             Dim _assembly As Reflection.Assembly = Reflection.Assembly.GetExecutingAssembly()
 
             Dim ResourceName = Me.GetType().Namespace & "." & FileName
-            Return New StreamReader(_assembly.GetManifestResourceStream(ResourceName)).ReadToEnd()
+            Using Reader As New StreamReader(_assembly.GetManifestResourceStream(ResourceName))
+                Return Reader.ReadToEnd()
+            End Using
         End Function
         Public Sub New()
             Load()
@@ -178,7 +180,9 @@ Public Class SimaticV5xAlarmGroupGenerator
             Dim _assembly As Reflection.Assembly = Reflection.Assembly.GetExecutingAssembly()
 
             Dim ResourceName = Me.GetType().Namespace & "." & FileName
-            Return New StreamReader(_assembly.GetManifestResourceStream(ResourceName)).ReadToEnd()
+            Using Reader As New StreamReader(_assembly.GetManifestResourceStream(ResourceName))
+                Return Reader.ReadToEnd()
+            End Using
         End Function
         Public Sub New()
             Load()
