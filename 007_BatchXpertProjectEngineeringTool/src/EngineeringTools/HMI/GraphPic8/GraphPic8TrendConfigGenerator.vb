@@ -265,8 +265,8 @@ Namespace EngineeringTools.HMI.GraphPic8
                         Try
                             ' Any failure while reading the module leaves the template's title in
                             ' place; the view is still written.
-                            Dim mod_Renamed = AIn.GetModule(BatchConfig, iModNo, PlcNo)
-                            ModuleView.Tables("ChartControl").Rows(0).Item("Title") = " " & mod_Renamed.Symbol & " " & mod_Renamed.Description
+                            Dim ControlModule = AIn.GetModule(BatchConfig, iModNo, PlcNo)
+                            ModuleView.Tables("ChartControl").Rows(0).Item("Title") = " " & ControlModule.Symbol & " " & ControlModule.Description
                         Catch ex As Exception
                         End Try
 
@@ -397,8 +397,8 @@ Namespace EngineeringTools.HMI.GraphPic8
                     ModuleView.ReadXml(New StringReader(My.Resources.GP8_Default_TrendModuleTemplate))
                     Dim ViewGuid As String = ModuleView.Tables("ChartControl").Rows(0).Item("Guid")
                     Try
-                        Dim mod_Renamed = PID.GetModule(BatchConfig, iModNo, PlcNo)
-                        ModuleView.Tables("ChartControl").Rows(0).Item("Title") = " " & mod_Renamed.Symbol & " " & mod_Renamed.Description
+                        Dim ControlModule = PID.GetModule(BatchConfig, iModNo, PlcNo)
+                        ModuleView.Tables("ChartControl").Rows(0).Item("Title") = " " & ControlModule.Symbol & " " & ControlModule.Description
                     Catch ex As Exception
                     End Try
 
@@ -516,8 +516,8 @@ Namespace EngineeringTools.HMI.GraphPic8
                         Dim ModVarGuid As String = res(0).Item("Guid")
                         Dim ViewGuid As String = ModuleView.Tables("ChartControl").Rows(0).Item("Guid")
                         Try
-                            Dim mod_Renamed = Counter.GetModule(BatchConfig, iModNo, PlcNo)
-                            ModuleView.Tables("ChartControl").Rows(0).Item("Title") = " " & mod_Renamed.Symbol & " " & mod_Renamed.Description
+                            Dim ControlModule = Counter.GetModule(BatchConfig, iModNo, PlcNo)
+                            ModuleView.Tables("ChartControl").Rows(0).Item("Title") = " " & ControlModule.Symbol & " " & ControlModule.Description
                         Catch ex As Exception
                         End Try
 
@@ -642,8 +642,8 @@ Namespace EngineeringTools.HMI.GraphPic8
                     ModuleView.ReadXml(New StringReader(My.Resources.GP8_Default_TrendModuleTemplate))
                     Dim ViewGuid As String = ModuleView.Tables("ChartControl").Rows(0).Item("Guid")
                     Try
-                        Dim mod_Renamed = FC.GetModule(BatchConfig, iModNo, PlcNo)
-                        ModuleView.Tables("ChartControl").Rows(0).Item("Title") = " " & mod_Renamed.Symbol & " " & mod_Renamed.Description
+                        Dim ControlModule = FC.GetModule(BatchConfig, iModNo, PlcNo)
+                        ModuleView.Tables("ChartControl").Rows(0).Item("Title") = " " & ControlModule.Symbol & " " & ControlModule.Description
                     Catch ex As Exception
                     End Try
 
