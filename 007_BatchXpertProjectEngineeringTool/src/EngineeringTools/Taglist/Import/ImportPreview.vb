@@ -24,11 +24,11 @@ Public Class ImportPreview
         ' Removes the placeholder pages TabPage1 and TabPage2 so only the module tabs remain.
         TabControl.TabPages.Clear()
 
-        For Each Module__1 As EnumControlModules In Modules.Keys
+        For Each ModuleType As EnumControlModules In Modules.Keys
 
-            Dim Table As DataTable = Modules(Module__1)
+            Dim Table As DataTable = Modules(ModuleType)
 
-            Dim Page As New TabPage(Module__1.ToString)
+            Dim Page As New TabPage(ModuleType.ToString)
             Dim Grid As DataGridView = New DataGridView()
             Page.Controls.Add(Grid)
             Grid.Dock = DockStyle.Fill
@@ -49,7 +49,7 @@ Public Class ImportPreview
             Grid.AllowUserToAddRows = False
             Grid.AllowUserToDeleteRows = False
             TabControl.TabPages.Add(Page)
-            Dict.Add(Module__1, Grid)
+            Dict.Add(ModuleType, Grid)
 
         Next
 
