@@ -217,14 +217,14 @@ Public Class UICultureChanger
             End If
             If f.FieldType Is GetType(ImageList) Then Continue For
             If f.FieldType.IsSubclassOf(GetType(Component)) Then
-                Dim obj1 As Component = TryCast(f.GetValue(Obj), Component)
-                If (obj1 IsNot Nothing) Then
-                    Components.Add(New FoundLocalizedObject(obj1, f))
+                Dim FieldComponent As Component = TryCast(f.GetValue(Obj), Component)
+                If (FieldComponent IsNot Nothing) Then
+                    Components.Add(New FoundLocalizedObject(FieldComponent, f))
                 End If
             ElseIf f.FieldType.BaseType Is GetType(DataGridViewColumn) Then
-                Dim obj1 As DataGridViewColumn = TryCast(f.GetValue(Obj), DataGridViewColumn)
-                If (obj1 IsNot Nothing) Then
-                    Components.Add(New FoundLocalizedObject(obj1, f))
+                Dim FieldColumn As DataGridViewColumn = TryCast(f.GetValue(Obj), DataGridViewColumn)
+                If (FieldColumn IsNot Nothing) Then
+                    Components.Add(New FoundLocalizedObject(FieldColumn, f))
                 End If
             End If
         Next
