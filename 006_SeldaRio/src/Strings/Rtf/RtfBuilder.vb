@@ -73,8 +73,7 @@ Namespace Strings.Rtf
     Get
       ' Counts the full RTF markup, header and tables included, and rebuilds it on every call; use
       ' Text.Length for the plain text. After Dispose this is the length of the type name.
-      Dim ret As Integer = Me.ToString.Length
-      Return ret
+      Return Me.ToString.Length
     End Get
     End Property
 
