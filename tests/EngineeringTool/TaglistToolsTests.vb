@@ -57,9 +57,12 @@ Namespace EngineeringTool
         Private Function Cell(ByVal sheet As String, ByVal row As Integer, ByVal title As String) As String
             Using book As New ExcelPackage(New FileInfo(File))
                 Dim ws = book.Workbook.Worksheets(sheet)
-                Dim column = Enumerable.Range(1, ws.Dimension.End.Column).First(Function(c) ws.Cells(1, c).Text = title)
-                Return ws.Cells(row, column).Text
+                Return ws.Cells(row, ColumnOf(ws, title)).Text
             End Using
+        End Function
+
+        Private Shared Function ColumnOf(ByVal sheet As ExcelWorksheet, ByVal title As String) As Integer
+            Return Enumerable.Range(1, sheet.Dimension.End.Column).First(Function(c) sheet.Cells(1, c).Text = title)
         End Function
 
         <Fact>
@@ -119,10 +122,7 @@ Namespace EngineeringTool
         <Fact>
         Public Sub AListWithoutAColumnForALanguageIsImportedWithTheOtherTexts()
             Export("Act")
-            Edit(Sub(book)
-                     Dim sheet = book.Worksheets("Act")
-                     sheet.DeleteColumn(Enumerable.Range(1, sheet.Dimension.End.Column).First(Function(c) sheet.Cells(1, c).Text = "Text_2"))
-                 End Sub)
+            Edit(Sub(book) book.Worksheets("Act").DeleteColumn(ColumnOf(book.Worksheets("Act"), "Text_2")))
             ShowImport().ButtonImportSelected.PerformClick()
             Assert.Equal({"1|Ventil V101|Valve|Ventil V101", "2|Ventil V102|Valve|Ventil V102", "3|Ventil P101|Valve|Ventil P101"}, Databases.Rows("BatchConfig", "SELECT NO, TEXT_0, TEXT_1, TEXT_2 FROM BC_ACT WHERE BC_PLC_NO = 1 ORDER BY NO"))
         End Sub

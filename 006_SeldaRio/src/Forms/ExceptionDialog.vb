@@ -130,7 +130,6 @@ Public Class ExceptionDialog
 
             ' Add an Ellipsis ( … ) if Text does not fit. 
             fmt.Trimming = StringTrimming.EllipsisCharacter
-            fmt.FormatFlags = StringFormatFlags.NoWrap
 
             textGraphics.MeasureString(textToFit, textFont, lengthAvailable.Size, fmt, _
                 charactersFittingLength, linesFilled)

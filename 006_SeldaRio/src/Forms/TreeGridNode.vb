@@ -65,7 +65,7 @@ Namespace Forms
                         End If
 
                         ' Root rows are always shown. Deeper rows are shown when every ancestor is expanded.
-                        If AncestorsExpanded() Or Level = 0 Then
+                        If AncestorsExpanded() Then
                             ShowSubItems()
                         Else
                             HideSubItems()

@@ -157,7 +157,6 @@ Public Class UnhandledExceptionDialog
                 stringFormat.LineAlignment = StringAlignment.Center
                 stringFormat.Alignment = StringAlignment.Near
                 stringFormat.Trimming = StringTrimming.EllipsisCharacter
-                stringFormat.FormatFlags = StringFormatFlags.NoWrap
                 graphic.MeasureString(textToFit, font, layoutRect.Size, stringFormat, charsFitted, linesFilled)
             End Using
 

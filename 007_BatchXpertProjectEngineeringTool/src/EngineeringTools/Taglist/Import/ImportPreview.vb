@@ -118,7 +118,7 @@ Public Class ImportPreview
         Dim Grid As DataGridView = sender
         Dim Column As DataGridViewColumn = Grid.Columns(e.ColumnIndex)
         If Column.SortMode <> DataGridViewColumnSortMode.Programmatic Then Exit Sub
-        Dim Ticked = Grid.Rows.Cast(Of DataGridViewRow).Where(Function(r) r.Cells(0).EditedFormattedValue = True).Select(Function(r) CType(r.DataBoundItem, DataRowView).Row).ToList
+        Dim Ticked As New HashSet(Of DataRow)(Grid.Rows.Cast(Of DataGridViewRow).Where(Function(r) r.Cells(0).EditedFormattedValue = True).Select(Function(r) CType(r.DataBoundItem, DataRowView).Row))
         Grid.Sort(Column, If(Grid.SortedColumn Is Column AndAlso Grid.SortOrder = SortOrder.Ascending, ComponentModel.ListSortDirection.Descending, ComponentModel.ListSortDirection.Ascending))
         For Each Row As DataGridViewRow In Grid.Rows
             Row.Cells(0).Value = Ticked.Contains(CType(Row.DataBoundItem, DataRowView).Row)
