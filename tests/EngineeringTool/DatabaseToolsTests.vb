@@ -80,6 +80,13 @@ Namespace EngineeringTool
         End Sub
 
         <Fact>
+        Public Sub TraceTestDataOfOneBatchHasNoBatchToBatchTransfers()
+            Dim builder As New BatchTraceTestDataBuilder(New SeldaRio.BatchXpert.DataBase.BDE(ApplicationSettings.Instance.BasicSettings.BDEConnectionString))
+            Assert.True(Threading.Tasks.Task.Run(Sub() builder.CreateRandomDataTraceGraph(1, 5, 1, 1)).Wait(10000))
+            Assert.Equal({"1|2"}, Databases.Rows("BDE", "SELECT COUNT(DISTINCT PRID), (SELECT COUNT(*) FROM BDE_BATCH_TRANSFER) FROM BDE_CHARGE"))
+        End Sub
+
+        <Fact>
         Public Sub BdeTestDataOfASecondDialogGoesOnWithItsNumbers()
             Dim tool = Show(New DatabaseOperations)
             For Each attempt In {1, 2}
@@ -116,6 +123,12 @@ Namespace EngineeringTool
                 Assert.Equal(5, phases.Dimension.End.Row)
                 Assert.Equal({"2", "Sudhaus", "Maische", "Heizen"}, {1, 2, 3, 5}.Select(Function(c) Convert.ToString(phases.Cells(3, c).Value)))
                 Assert.Equal(1, book.Workbook.Worksheets("Classes").Dimension.End.Row)
+            End Using
+
+            Databases.Server.Execute("BatchConfig", "DELETE FROM BC_AREAS WHERE NO = 2")
+            ShowLocalization(file, "Areas").ButtonExportSelected.PerformClick()
+            Using book As New ExcelPackage(New FileInfo(file))
+                Assert.Equal(2, book.Workbook.Worksheets("Areas").Dimension.End.Row)
             End Using
         End Sub
 

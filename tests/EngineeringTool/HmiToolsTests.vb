@@ -72,7 +72,8 @@ Namespace EngineeringTool
 
         <Fact>
         Public Sub MoviconWritesTheListsOfTheChosenPlc()
-            Databases.Server.Execute("BatchConfig", "UPDATE BC_AIN SET TEXT_0 = 'Drück ' || CODE WHERE CODE = 'PT201'")
+            Databases.Server.Execute("BatchConfig", "UPDATE BC_AIN SET TEXT_0 = 'Drück ' || CODE WHERE CODE = 'PT201'",
+                "UPDATE BC_PHASES SET TEXT_0 = 'Gären', TEXT_1 = 'Gären', TEXT_2 = 'Gären' WHERE TEXT_0 = 'Gaeren'", "DELETE FROM BC_RECIPE_TEXT WHERE BC_AREA_NO = 2")
             Dim tool = Show(New Movicon.Movicon)
             tool.PlcComboBox.SelectedIndex = 2
             tool.ControlModuleList.CheckAllItems()
@@ -88,7 +89,8 @@ Namespace EngineeringTool
             Assert.Contains("V;PLCx2_Act001_GAl;;Bit;Flag;0.0;;Alarms;", Read("PLC2_AlarmVariableLists.csv"))
             Assert.Contains("[DRV]S7 TCP.Sta=PLCx2|Addr=DB2.DBX34.0", Read("PLC2_AlarmVariableLists.csv"))
             Assert.Contains("V201", Read("PLC2_TextLists.csv"))
-            Assert.Contains("PLCx2_Unit003_Phases;|Gaeren|;|Gaeren|;|Gaeren|", Read("PLC2_Unit3_Phases.csv"))
+            Assert.Contains("PLCx2_Unit003_Phases;|Gären|;|Gären|;|Gären|", Read("PLC2_Unit3_Phases.csv"))
+            Assert.Contains("PLCx2_Unit003_Recipes;---|;---|;---|", Read("PLC2_Unit3_Recipes.csv"))
             Dim properties = Read("PLC2_Unit3_Properties.csv")
             Assert.Contains("PLCx2_Unit003_Property01_Name;Volumen", properties)
             Assert.Contains("PLCx2_Unit003_Property12_Name;Druck", properties)
@@ -96,7 +98,17 @@ Namespace EngineeringTool
 
         <Fact>
         Public Sub GraphPic8WritesTheTrendConfigurationIntoTheChosenFolder()
+            Dim visu As String = Path.Combine(Databases.Folder, "Project", "Visu")
+            For Each folder In {"Measure1", "Measure1.old"}
+                Directory.CreateDirectory(Path.Combine(visu, folder))
+                IO.File.WriteAllText(Path.Combine(visu, folder, "mrsConfig.xml"), "<MRSConfig />")
+            Next
+            IO.File.WriteAllText(Path.Combine(visu, "Plant.gpp"), "")
+            Dim project As New SeldaRio.BatchXpert.Configuration.BatchXpertProjectFile
+            project.Save(Path.Combine(Databases.Folder, "Project", "Plant.bxproj"))
+            SeldaRio.BatchXpert.Configuration.GeneralBatchXpertSettings.Instance.ProjectFileName = project.FileName
             Dim tool = Show(New GraphPic8.GraphPic8)
+            Assert.True(IO.File.Exists(tool.TrendTextBoxExistingConfigFile.Text), tool.TrendTextBoxExistingConfigFile.Text)
             tool.TrendPlcComboBox.SelectedIndex = 1
             tool.TrendControlModuleList.CheckAllItems()
             For Each typed In {"/", Output & "/"}

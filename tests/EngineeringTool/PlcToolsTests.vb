@@ -21,7 +21,8 @@ Namespace EngineeringTool
             Show(tool)
             plc.SelectedIndex = 1
             modules.CheckAllItems()
-            folder.DirectoryName = New DirectoryInfo(Output & Path.DirectorySeparatorChar)
+            ' A folder chosen in the browse dialog has no separator at its end.
+            folder.DirectoryName = New DirectoryInfo(Output)
             Return tool
         End Function
 
@@ -84,6 +85,7 @@ Namespace EngineeringTool
 
         <Fact>
         Public Sub SimaticTia1200WritesTheTagTable()
+            Databases.Server.Execute("BatchConfig", "UPDATE BC_ACT SET IO_ADRESS = NULL WHERE CODE = 'V102'")
             Dim tool = New SimaticTIA1200.SimaticTIA1200
             Prepare(tool, tool.PlcComboBox, tool.ControlModuleList, tool.FileNameSelection)
             tool.ButtonGenerateSymbolic.PerformClick()
@@ -94,6 +96,7 @@ Namespace EngineeringTool
                 Assert.Contains(rows, Function(r) r.StartsWith("V101") AndAlso r.EndsWith("1.0"))
                 Assert.Contains(rows, Function(r) r.StartsWith("LS101"))
                 Assert.DoesNotContain(rows, Function(r) r.StartsWith("LS102"))
+                Assert.DoesNotContain(rows, Function(r) r.StartsWith("V102"))
             End Using
         End Sub
 

@@ -38,6 +38,12 @@ Namespace Library
             grid.Nodes.Insert(0, New TreeGridNode("Tank T-0"))
             Assert.Equal("Tank T-0", grid.Nodes(0).Text)
             Assert.Equal(5, grid.SubItemGrid.Rows.Count)
+
+            Dim replaced = grid.Nodes(0), replacement As New TreeGridNode("Tank T-00")
+            grid.Nodes(0) = replacement
+            Assert.Same(grid.SubItemGrid, replacement.SubItems.DataGridView)
+            Assert.Null(replaced.SubItems.DataGridView)
+            Assert.Equal(5, grid.SubItemGrid.Rows.Count)
         End Sub
 
         <Fact>
@@ -124,6 +130,10 @@ Namespace Library
             Dim ended = System.Threading.Tasks.Task.Run(Sub() failing.EndCancel())
             Assert.True(ended.Wait(5000))
             Assert.ThrowsAny(Of Exception)(Sub() run.Wait())
+
+            ' A task that has ended, or has not started, is cancelled at once.
+            Assert.True(System.Threading.Tasks.Task.Run(Sub() failing.Cancel()).Wait(5000))
+            Assert.True(System.Threading.Tasks.Task.Run(Sub() Call New FailingTask().Cancel()).Wait(5000))
         End Sub
 
         <Fact>
@@ -166,6 +176,10 @@ Namespace Library
             Assert.Contains("Path C:\Daten\Batches", text)
             Assert.Contains("Fehler beim Rühren {Rührwerk M-3}", LogEntries().Last().Message)
             Assert.Contains("Fehler beim Rühren", Hosted(Of RichTextBox)().Text)
+
+            Dim notAFolder As String = Path.GetTempFileName()
+            Assert.ThrowsAny(Of IOException)(Sub() Example.MainWindow.BatchProtocol().SaveFile(Path.Combine(notAFolder, "batch.rtf")))
+            IO.File.Delete(notAFolder)
         End Sub
 
         <Fact>

@@ -73,13 +73,13 @@ Public Class ExceptionReportGenerator
         Mes.Attachments.Add(New Attachment(ECRPath))
 
         ' The system.net/mailSettings/smtp section of the program's configuration file, when it
-        ' names a host, sets the server instead.
+        ' names a host, sets the server instead. The account's user name and password come only
+        ' from that section's network element.
         Dim Mail As New SmtpClient()
         If String.IsNullOrEmpty(Mail.Host) Then
             Mail.Host = "smtp.gmx.com"
             Mail.Port = 25
             Mail.EnableSsl = True
-            Mail.Credentials = New NetworkCredential("error.reports@vendor.example", "<SMTP_PASSWORD>")
         End If
 
         Mail.Send(Mes)

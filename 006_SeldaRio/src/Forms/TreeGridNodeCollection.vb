@@ -118,7 +118,10 @@ Public Class TreeGridNodeCollection
             Return CType(_TreeNodeCollection(index), TreeGridNode)
         End Get
         Set(ByVal value As TreeGridNode)
+            ' Like Remove and Add: the replaced node's rows leave the grid and the new node joins it.
+            DetachFromGrid(Item(index))
             _TreeNodeCollection(index) = value
+            value.TreeGridView = _TreeGridView
         End Set
     End Property
 

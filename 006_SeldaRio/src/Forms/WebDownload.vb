@@ -138,16 +138,18 @@ Public Class WebDownload
         Me.SetState(EnumStatus.Aborted)
       Else
 
-        Me.SetState(EnumStatus.Done)
-
         Dim FileInfo As New System.IO.FileInfo(_TempFileNAme)
         If Not FileInfo.Directory.Exists Then FileInfo.Directory.Create()
-        ' Overwrites an existing target; the temp copy is removed in Finally.
+        ' Overwrites an existing target; the temp copy is removed in Finally. A target that
+        ' cannot be replaced ends in the Failure state through the Catch.
         FileInfo.CopyTo(_LocalFileName, True)
+
+        Me.SetState(EnumStatus.Done)
 
       End If
 
     Catch ex As Exception
+      Me.SetState(EnumStatus.Failure)
       MsgBox(ex.Message)
     Finally
       Try
@@ -211,7 +213,7 @@ Public Class WebDownload
     End If
   End Sub
 
-  Private Function FormatBytesToMb(ByVal bytes As Integer) As String
+  Private Function FormatBytesToMb(ByVal bytes As Long) As String
     ' 1048576 is 1024 * 1024; 5,242,880 bytes shows as "5.00 MB".
     Return CSng(bytes / 1048576.0).ToString("0.00") & " MB"
   End Function

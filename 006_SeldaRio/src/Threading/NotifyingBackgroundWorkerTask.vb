@@ -39,11 +39,13 @@ Public MustInherit Class NotifyingBackgroundWorkerTask
 
 #Region "Cancel Implementation"
     ''' <summary>
-    ''' Signalled while no cancel is pending: BeginCancel resets it and DoWork sets it again when
-    ''' OnDoWork returns, so EndCancel waits for the task to stop.
+    ''' Signalled while no cancel is pending: BeginCancel resets it while the task runs and DoWork
+    ''' sets it again when OnDoWork returns, so EndCancel waits for the task to stop. A task that
+    ''' does not run keeps it set, so EndCancel returns at once.
     ''' </summary>
     Private _CancelHandle As New System.Threading.EventWaitHandle(True, System.Threading.EventResetMode.ManualReset)
     Private _Canceling As Boolean = False
+    Private _Running As Boolean = False
 
     Public ReadOnly Property Canceling As Boolean
         Get
@@ -56,14 +58,20 @@ Public MustInherit Class NotifyingBackgroundWorkerTask
 #Region "DoWork Implementation"
     Public Sub DoWork(ByVal e As System.ComponentModel.DoWorkEventArgs) Implements NotifyingBackgroundWorker.IBackgroundRunable.DoWork
         ' Clears any cancel requested before the run started.
-        Me._Canceling = False
-        Me._CancelHandle.Set()
+        SyncLock Me._CancelHandle
+            Me._Canceling = False
+            Me._CancelHandle.Set()
+            Me._Running = True
+        End SyncLock
         Try
             OnDoWork(e)
         Finally
             ' Wakes any EndCancel waiting for the task to stop, also when the task failed.
-            Me._Canceling = False
-            Me._CancelHandle.Set()
+            SyncLock Me._CancelHandle
+                Me._Running = False
+                Me._Canceling = False
+                Me._CancelHandle.Set()
+            End SyncLock
         End Try
     End Sub
 
@@ -84,8 +92,10 @@ Public MustInherit Class NotifyingBackgroundWorkerTask
 
 #Region "Cancel Methods"
     Public Sub BeginCancel() Implements NotifyingBackgroundWorker.ICancelable.BeginCancel
-        Me._CancelHandle.Reset()
-        Me._Canceling = True
+        SyncLock Me._CancelHandle
+            If Me._Running Then Me._CancelHandle.Reset()
+            Me._Canceling = True
+        End SyncLock
     End Sub
 
     Public Sub Cancel() Implements NotifyingBackgroundWorker.ICancelable.Cancel

@@ -894,9 +894,8 @@ Namespace Strings.Rtf
     ''' An <see cref="RtfBuilder"/> object with a default font and default colors.
     ''' </returns>
     Public Shared Function CreateDefault() As RtfBuilder
-      Using f As New Font("Tahoma", 8.25!, FontStyle.Regular, GraphicsUnit.Point)
-        Return New RtfBuilder(f, Color.Black)
-      End Using
+      ' The font stays in the builder's font table, so it is not disposed here.
+      Return New RtfBuilder(New Font("Tahoma", 8.25!, FontStyle.Regular, GraphicsUnit.Point), Color.Black)
     End Function
 
     ''' <summary>
@@ -970,7 +969,7 @@ Namespace Strings.Rtf
         File.WriteAllText(filePath, builder.ToString(format))
         Return New FileInfo(filePath)
       Catch ex As IOException
-        Return Nothing
+        Throw
       End Try
     End Function
 #End Region

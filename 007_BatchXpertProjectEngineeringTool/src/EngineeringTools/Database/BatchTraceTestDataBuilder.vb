@@ -196,9 +196,9 @@ Public Class BatchTraceTestDataBuilder
             Next
 
             Dim ConStringPairs As New HashSet(Of String)()
-            For i = 1 To BtBConnections
-                ' BatchCount must be at least 2. Otherwise the loop below can never draw two
-                ' different indices.
+            ' Fewer than two batches give no batch-to-batch transfers, since the loop below could
+            ' never draw two different indices.
+            For i = 1 To If(Ids.Count > 1, BtBConnections, 0)
                 Dim ia = Rnd.Next(Ids.Count)
                 Dim ib = Rnd.Next(Ids.Count)
                 While ia = ib

@@ -134,6 +134,8 @@ Namespace EngineeringTools.Database
                 Worksheet.Cells(rowIDX, header("text_1")).Value = area.Data("TEXT_1")
                 Worksheet.Cells(rowIDX, header("text_2")).Value = area.Data("TEXT_2")
             Next
+            ' Rows of elements that are no longer in the database are removed.
+            If Worksheet.Dimension.End.Row > rowIDX Then Worksheet.DeleteRow(rowIDX + 1, Worksheet.Dimension.End.Row - rowIDX)
         End Sub
 
         Private Sub ExportClasses(ByVal Worksheet As ExcelWorksheet)
@@ -156,6 +158,7 @@ Namespace EngineeringTools.Database
                     Worksheet.Cells(rowIDX, header("text_2")).Value = class1.Data("TEXT_2")
                 Next
             Next
+            If Worksheet.Dimension.End.Row > rowIDX Then Worksheet.DeleteRow(rowIDX + 1, Worksheet.Dimension.End.Row - rowIDX)
         End Sub
 
         Private Sub ExportPhases(ByVal Worksheet As ExcelWorksheet)
@@ -183,6 +186,7 @@ Namespace EngineeringTools.Database
                     Next
                 Next
             Next
+            If Worksheet.Dimension.End.Row > rowIDX Then Worksheet.DeleteRow(rowIDX + 1, Worksheet.Dimension.End.Row - rowIDX)
         End Sub
 
         Private Sub ExportParameters(ByVal Worksheet As ExcelWorksheet)
@@ -211,6 +215,7 @@ Namespace EngineeringTools.Database
                     Next
                 Next
             Next
+            If Worksheet.Dimension.End.Row > rowIDX Then Worksheet.DeleteRow(rowIDX + 1, Worksheet.Dimension.End.Row - rowIDX)
         End Sub
 
         Private Sub ExportProperties(ByVal Worksheet As ExcelWorksheet)
@@ -235,6 +240,7 @@ Namespace EngineeringTools.Database
                     Next
                 Next
             Next
+            If Worksheet.Dimension.End.Row > rowIDX Then Worksheet.DeleteRow(rowIDX + 1, Worksheet.Dimension.End.Row - rowIDX)
         End Sub
 
         Private Function BuildColumnHeaderMapping(ByVal Worksheet As ExcelWorksheet) As Dictionary(Of String, Integer)

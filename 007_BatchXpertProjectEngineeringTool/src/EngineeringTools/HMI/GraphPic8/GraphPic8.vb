@@ -103,9 +103,9 @@ Public Class GraphPic8
             If visuProjectXml Is Nothing Then Exit Try
             Dim files As FileInfo() = visuProjectXml.Directory.GetFiles("mrsConfig.xml", SearchOption.AllDirectories)
             For Each file As FileInfo In files
-                ' SelectedText inserts at the caret instead of replacing the text, so every
-                ' mrsConfig.xml found below the visualisation project folder is added to the box.
-                TrendTextBoxExistingConfigFile.SelectedText = file.FullName
+                ' The first mrsConfig.xml found below the visualisation project folder fills the box.
+                TrendTextBoxExistingConfigFile.Text = file.FullName
+                Exit For
             Next
 
         Catch ex As Exception

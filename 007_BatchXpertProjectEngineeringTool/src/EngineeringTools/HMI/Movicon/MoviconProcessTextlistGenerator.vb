@@ -46,24 +46,24 @@ Namespace EngineeringTools.HMI.Movicon
                 Dim fiPhases As New IO.FileInfo(PathPhases)
                 ' The folder is created first, because writing into a missing folder fails.
                 If Not fiPhases.Directory.Exists Then fiPhases.Directory.Create()
-                ' ASCII encoding turns any character outside ASCII into "?". The False argument
+                ' The texts are written as UTF-8, like the other Movicon lists. The False argument
                 ' overwrites an existing file rather than appending to it.
-                FileIO.FileSystem.WriteAllText(PathPhases, w.ToString(TableUnitPhases), False, System.Text.Encoding.ASCII)
+                FileIO.FileSystem.WriteAllText(PathPhases, w.ToString(TableUnitPhases), False, System.Text.Encoding.UTF8)
                 LogInfo("Saved File to Disk at: " & PathPhases)
                 Dim PathRecipes As String = $"{Me.OutputPath}\PLC{PlcNo}_Unit_Recipes.csv"
                 Dim fiRecipes As New IO.FileInfo(PathRecipes)
                 If Not fiRecipes.Directory.Exists Then fiRecipes.Directory.Create()
-                FileIO.FileSystem.WriteAllText(PathRecipes, w.ToString(TableUnitRecipes), False, System.Text.Encoding.ASCII)
+                FileIO.FileSystem.WriteAllText(PathRecipes, w.ToString(TableUnitRecipes), False, System.Text.Encoding.UTF8)
                 LogInfo("Saved File to Disk at: " & PathRecipes)
                 Dim PathProperties As String = $"{Me.OutputPath}\PLC{PlcNo}_Unit_Properties.csv"
                 Dim fiProperties As New IO.FileInfo(PathProperties)
                 If Not fiProperties.Directory.Exists Then fiProperties.Directory.Create()
-                FileIO.FileSystem.WriteAllText(PathProperties, w.ToString(TableUnitProperties), False, System.Text.Encoding.ASCII)
+                FileIO.FileSystem.WriteAllText(PathProperties, w.ToString(TableUnitProperties), False, System.Text.Encoding.UTF8)
                 LogInfo("Saved File to Disk at: " & PathProperties)
                 Dim PathParameters As String = $"{Me.OutputPath}\PLC{PlcNo}_Unit_Parameters.csv"
                 Dim fiParameters As New IO.FileInfo(PathParameters)
                 If Not fiParameters.Directory.Exists Then fiParameters.Directory.Create()
-                FileIO.FileSystem.WriteAllText(PathParameters, w.ToString(TableUnitParameters), False, System.Text.Encoding.ASCII)
+                FileIO.FileSystem.WriteAllText(PathParameters, w.ToString(TableUnitParameters), False, System.Text.Encoding.UTF8)
                 LogInfo("Saved File to Disk at: " & PathParameters)
             End If
         End Sub
@@ -95,7 +95,8 @@ Namespace EngineeringTools.HMI.Movicon
             Dim PhasesT2 As New Text.StringBuilder
             ' The list is positional: each slot ends with "|", and slot i holds the text of phase
             ' number i, counting from 0. A number with no phase leaves its slot empty.
-            For j = 0 To Phases(Phases.Count - 1).No
+            ' A class without phases gives an empty list.
+            For j = 0 To If(Phases.Count > 0, Phases(Phases.Count - 1).No, -1)
                 ' Only one pointer walks the phase list, so phases must come sorted by ascending
                 ' No. A phase that is out of order never matches, and neither does any phase after
                 ' it.
@@ -134,7 +135,7 @@ Namespace EngineeringTools.HMI.Movicon
                 Dim Path As String = $"{Me.OutputPath}\PLC{PlcNo}_Unit{Unit.No}_Phases.csv"
                 Dim fi As New IO.FileInfo(Path)
                 If Not fi.Directory.Exists Then fi.Directory.Create()
-                FileIO.FileSystem.WriteAllText(Path, w.ToString(Table), False, System.Text.Encoding.ASCII)
+                FileIO.FileSystem.WriteAllText(Path, w.ToString(Table), False, System.Text.Encoding.UTF8)
                 LogInfo("Saved File to Disk at: " & Path)
                 Return Table
             End If
@@ -164,7 +165,7 @@ Namespace EngineeringTools.HMI.Movicon
                 Dim Path As String = $"{Me.OutputPath}\PLC{PlcNo}_Unit{Unit.No}_Properties.csv"
                 Dim fi As New IO.FileInfo(Path)
                 If Not fi.Directory.Exists Then fi.Directory.Create()
-                FileIO.FileSystem.WriteAllText(Path, w.ToString(Table), False, System.Text.Encoding.ASCII)
+                FileIO.FileSystem.WriteAllText(Path, w.ToString(Table), False, System.Text.Encoding.UTF8)
                 LogInfo("Saved File to Disk at: " & Path)
                 Return Table
             End If
@@ -184,7 +185,8 @@ Namespace EngineeringTools.HMI.Movicon
             RecipesT0.Append("---|")
             RecipesT1.Append("---|")
             RecipesT2.Append("---|")
-            For i = 1 To Recipes(Recipes.Count - 1).No
+            ' An area without recipes gives only the placeholder.
+            For i = 1 To If(Recipes.Count > 0, Recipes(Recipes.Count - 1).No, 0)
                 ' The count check keeps CurrentRecipe inside the list once every recipe has been
                 ' placed. Like the phases, the recipes must be sorted by ascending No.
                 If Recipes.Count > CurrentRecipe AndAlso Recipes(CurrentRecipe).No = i Then
@@ -210,7 +212,7 @@ Namespace EngineeringTools.HMI.Movicon
                 Dim Path As String = $"{Me.OutputPath}\PLC{PlcNo}_Unit{Unit.No}_Recipes.csv"
                 Dim fi As New IO.FileInfo(Path)
                 If Not fi.Directory.Exists Then fi.Directory.Create()
-                FileIO.FileSystem.WriteAllText(Path, w.ToString(Table), False, System.Text.Encoding.ASCII)
+                FileIO.FileSystem.WriteAllText(Path, w.ToString(Table), False, System.Text.Encoding.UTF8)
                 LogInfo("Saved File to Disk at: " & Path)
                 Return Table
             End If
@@ -271,7 +273,7 @@ Namespace EngineeringTools.HMI.Movicon
                 Dim Path As String = $"{Me.OutputPath}\PLC{PlcNo}_Unit{Unit.No}_Parameters.csv"
                 Dim fi As New IO.FileInfo(Path)
                 If Not fi.Directory.Exists Then fi.Directory.Create()
-                FileIO.FileSystem.WriteAllText(Path, w.ToString(Table), False, System.Text.Encoding.ASCII)
+                FileIO.FileSystem.WriteAllText(Path, w.ToString(Table), False, System.Text.Encoding.UTF8)
                 LogInfo("Saved File to Disk at: " & Path)
                 Return Table
             End If

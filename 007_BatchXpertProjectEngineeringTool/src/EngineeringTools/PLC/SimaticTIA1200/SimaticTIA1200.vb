@@ -33,7 +33,8 @@ Public Class SimaticTIA1200
             If PlcComboBox.SelectedPLC Is Nothing Then Throw New ArgumentException("no PLC selected")
             Dim tmp As New SimaticTIASymbolicGenerator
             tmp.PLCNo = PlcComboBox.SelectedPLC.No
-            tmp.OutputPath = FileNameSelection.DirectoryName.FullName
+            ' The generator appends its file name directly, so the folder ends with a separator.
+            tmp.OutputPath = FileNameSelection.DirectoryName.FullName.TrimEnd("\"c) & "\"
             ' Clearing first guarantees the generator receives exactly the modules ticked now. No
             ' check is made for an empty selection.
             tmp.ModulesToGenerate.Clear()

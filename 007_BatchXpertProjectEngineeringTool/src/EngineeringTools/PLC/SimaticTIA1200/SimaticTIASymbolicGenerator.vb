@@ -135,6 +135,9 @@ Public Class SimaticTIASymbolicGenerator
                     LogWarning($"Invalid IO Address for Actuator {dataRow("NO").ToString}")
                     Continue For
                 End Try
+            Else
+                ' A NULL address gives no tag, like an empty one.
+                Continue For
             End If
             ApendRow(table, {dataRow("CODE") & " Out",
                              "IO",
