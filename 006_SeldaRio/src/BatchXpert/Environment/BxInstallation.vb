@@ -19,7 +19,7 @@ Public Class BxInstallation
         Return WithSeparator(GeneralBatchXpertSettings.Instance.DataBaseBackupPath)
     End Function
 
-    Private Shared Function WithSeparator(ByVal path As String) As String
+    Public Shared Function WithSeparator(ByVal path As String) As String
         If path.EndsWith("\") OrElse path.EndsWith("/") Then Return path
         Return path & "\"
     End Function

@@ -34,7 +34,7 @@ Public Class SimaticTIA1200
             Dim tmp As New SimaticTIASymbolicGenerator
             tmp.PLCNo = PlcComboBox.SelectedPLC.No
             ' The generator appends its file name directly, so the folder ends with a separator.
-            tmp.OutputPath = FileNameSelection.DirectoryName.FullName.TrimEnd("\"c) & "\"
+            tmp.OutputPath = SeldaRio.BatchXpert.Environment.BxInstallation.WithSeparator(FileNameSelection.DirectoryName.FullName)
             ' Clearing first guarantees the generator receives exactly the modules ticked now. No
             ' check is made for an empty selection.
             tmp.ModulesToGenerate.Clear()

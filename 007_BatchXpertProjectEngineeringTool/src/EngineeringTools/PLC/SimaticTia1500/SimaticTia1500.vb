@@ -52,7 +52,7 @@ Partial Public Class SimaticTia1500
 
             Dim Generator As New SimaticTIA1500SymbolicGenerator
             Generator.PLCNo = PlcComboBox.SelectedPLC.No
-            Generator.OutputPath = FileNameSelection.DirectoryName.FullName.TrimEnd("\"c) & "\"
+            Generator.OutputPath = SeldaRio.BatchXpert.Environment.BxInstallation.WithSeparator(FileNameSelection.DirectoryName.FullName)
             ' Clearing first means the generator gets exactly the modules checked at click time.
             Generator.ModulesToGenerate.Clear()
             Generator.ModulesToGenerate.AddRange(ControlModuleList.CheckedModules)
@@ -75,7 +75,7 @@ Partial Public Class SimaticTia1500
 
             Dim Generator As New SimaticTIA1500DataBlockGenerator
             Generator.PLCNo = PlcComboBox.SelectedPLC.No
-            Generator.OutputPath = FileNameSelection.DirectoryName.FullName.TrimEnd("\"c) & "\"
+            Generator.OutputPath = SeldaRio.BatchXpert.Environment.BxInstallation.WithSeparator(FileNameSelection.DirectoryName.FullName)
             Generator.ModulesToGenerate.Clear()
             Generator.ModulesToGenerate.AddRange(ControlModuleList.CheckedModules)
 
@@ -97,7 +97,7 @@ Partial Public Class SimaticTia1500
 
             Dim Generator As New TransIOGenerator
             Generator.PLCNo = PlcComboBox.SelectedPLC.No
-            Generator.OutputPath = FileNameSelection.DirectoryName.FullName.TrimEnd("\"c) & "\"
+            Generator.OutputPath = SeldaRio.BatchXpert.Environment.BxInstallation.WithSeparator(FileNameSelection.DirectoryName.FullName)
             Generator.ModulesToGenerate.Clear()
             Generator.ModulesToGenerate.AddRange(ControlModuleList.CheckedModules)
 
@@ -120,7 +120,7 @@ Partial Public Class SimaticTia1500
             ' no consistency check runs, unlike the other three generators.
             Dim Generator As New SimaticTIA1500AlarmGroupGenerator
             Generator.PLCNo = PlcComboBox.SelectedPLC.No
-            Generator.OutputPath = FileNameSelection.DirectoryName.FullName.TrimEnd("\"c) & "\"
+            Generator.OutputPath = SeldaRio.BatchXpert.Environment.BxInstallation.WithSeparator(FileNameSelection.DirectoryName.FullName)
 
             Me.BeginWork(Generator)
         Catch ex As Exception

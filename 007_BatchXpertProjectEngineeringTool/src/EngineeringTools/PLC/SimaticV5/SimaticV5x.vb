@@ -72,7 +72,7 @@ Public Class SimaticV5x : Inherits EngineeringControlBase
 
             Dim Generator As New SimaticV5xSymbolicGenerator
             Generator.PLCNo = Me.PlcComboBox.SelectedPLC.No
-            Generator.OutputPath = Me.FileNameSelection.DirectoryName.FullName.TrimEnd("\"c) & "\"
+            Generator.OutputPath = SeldaRio.BatchXpert.Environment.BxInstallation.WithSeparator(Me.FileNameSelection.DirectoryName.FullName)
 
             ' Clearing first means the generator receives exactly the modules checked in the list
             ' and nothing else.
@@ -114,7 +114,7 @@ Public Class SimaticV5x : Inherits EngineeringControlBase
 
             Dim Generator As New SimaticV5xDataBlockGenerator
             Generator.PLCNo = Me.PlcComboBox.SelectedPLC.No
-            Generator.OutputPath = Me.FileNameSelection.DirectoryName.FullName.TrimEnd("\"c) & "\"
+            Generator.OutputPath = SeldaRio.BatchXpert.Environment.BxInstallation.WithSeparator(Me.FileNameSelection.DirectoryName.FullName)
 
             Generator.ModulesToGenerate.Clear()
             Generator.ModulesToGenerate.AddRange(ControlModuleList.CheckedModules)
@@ -136,7 +136,7 @@ Public Class SimaticV5x : Inherits EngineeringControlBase
 
             Dim Generator As New SimaticTia1500.TransIOGenerator
             Generator.PLCNo = Me.PlcComboBox.SelectedPLC.No
-            Generator.OutputPath = Me.FileNameSelection.DirectoryName.FullName.TrimEnd("\"c) & "\"
+            Generator.OutputPath = SeldaRio.BatchXpert.Environment.BxInstallation.WithSeparator(Me.FileNameSelection.DirectoryName.FullName)
 
             Generator.ModulesToGenerate.Clear()
             Generator.ModulesToGenerate.AddRange(ControlModuleList.CheckedModules)
@@ -158,7 +158,7 @@ Public Class SimaticV5x : Inherits EngineeringControlBase
             ' checked-module list. Only the PLC number and output path are passed.
             Dim Generator As New SimaticV5xAlarmGroupGenerator
             Generator.PLCNo = Me.PlcComboBox.SelectedPLC.No
-            Generator.OutputPath = Me.FileNameSelection.DirectoryName.FullName.TrimEnd("\"c) & "\"
+            Generator.OutputPath = SeldaRio.BatchXpert.Environment.BxInstallation.WithSeparator(Me.FileNameSelection.DirectoryName.FullName)
 
             Me.BeginWork(Generator)
         Catch ex As Exception
